@@ -24,7 +24,7 @@ Public Class frm_LicensePeriod
         End Try
         ExpiryTime = DateTime.FromBinary(ExpiryDate)
         txt_LicenseDays.Text = Int((ExpiryTime.Ticks - DateTime.Today.Ticks) / (1000L * 10000 * 60 * 60 * 24)) & " Days"
-        txt_LicenseDays.SelectedText = 0
+        txt_LicenseDays.SelectionStart = 0
         Exit Sub
 ReadFromDisk:
         'Get its info from disk
