@@ -24,6 +24,8 @@ Partial Class frmMain
     Private Sub InitializeComponent()
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip
         Me.mnu_File = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnu_Open = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnu_Save = New System.Windows.Forms.ToolStripMenuItem
         Me.mnu_Exit = New System.Windows.Forms.ToolStripMenuItem
         Me.mnu_Help = New System.Windows.Forms.ToolStripMenuItem
         Me.mnu_LicensePeriod = New System.Windows.Forms.ToolStripMenuItem
@@ -41,9 +43,19 @@ Partial Class frmMain
         '
         'mnu_File
         '
-        Me.mnu_File.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnu_Exit})
+        Me.mnu_File.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnu_Open, Me.mnu_Save, Me.mnu_Exit})
         Me.mnu_File.Name = "mnu_File"
         Me.mnu_File.Text = "&File"
+        '
+        'mnu_Open
+        '
+        Me.mnu_Open.Name = "mnu_Open"
+        Me.mnu_Open.Text = "&Open..."
+        '
+        'mnu_Save
+        '
+        Me.mnu_Save.Name = "mnu_Save"
+        Me.mnu_Save.Text = "&Save..."
         '
         'mnu_Exit
         '
@@ -91,6 +103,8 @@ Partial Class frmMain
     End Sub
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
     Friend WithEvents mnu_File As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Open As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Save As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnu_Exit As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnu_Help As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnu_LicensePeriod As System.Windows.Forms.ToolStripMenuItem

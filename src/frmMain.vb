@@ -3,6 +3,37 @@
 ''' </summary>
 Public Class frmMain
 
+    Private Sub mnu_Open_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Open.Click
+        Using dlg As New OpenFileDialog
+            dlg.Filter = "Case files (*.txt)|*.txt|All files (*.*)|*.*"
+            If dlg.ShowDialog(Me) = DialogResult.OK Then OpenCase(dlg.FileName)
+        End Using
+    End Sub
+
+    Private Sub mnu_Save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Save.Click
+        Using dlg As New SaveFileDialog
+            dlg.Filter = "Case files (*.txt)|*.txt|All files (*.*)|*.*"
+            dlg.FileName = My.Application.FileName
+            If dlg.ShowDialog(Me) = DialogResult.OK Then SaveCase(dlg.FileName)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Loads the case file into the editor; it becomes the open case.
+    ''' </summary>
+    Public Sub OpenCase(ByVal FileName As String)
+        txt_Input.Text = My.Computer.FileSystem.ReadAllText(FileName)
+        My.Application.FileName = FileName
+    End Sub
+
+    ''' <summary>
+    ''' Writes the editor to the case file; it becomes the open case.
+    ''' </summary>
+    Public Sub SaveCase(ByVal FileName As String)
+        My.Computer.FileSystem.WriteAllText(FileName, txt_Input.Text, False)
+        My.Application.FileName = FileName
+    End Sub
+
     Private Sub mnu_Exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Exit.Click
         Me.Close()
     End Sub
