@@ -224,11 +224,9 @@ Namespace Microsoft.DirectX.Direct3D
     ''' </summary>
     Public Class Font
         Public Device As Device
-        Public Description As System.Drawing.Font
 
         Public Sub New(ByVal device_ As Device, ByVal font As System.Drawing.Font)
             Device = device_
-            Description = font
         End Sub
 
         Public Sub DrawText(ByVal sprite As Object, ByVal text As String, ByVal x As Integer, ByVal y As Integer, ByVal color As Color)
@@ -280,7 +278,6 @@ Namespace Microsoft.DirectX.Direct3D
 
     Public Enum Cull
         None = 1
-        Clockwise = 2
         CounterClockwise = 3
     End Enum
 
