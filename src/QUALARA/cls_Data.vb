@@ -237,13 +237,12 @@ Public Class cls_Data
                 Next
 
                 Dim value As Double
-                For i = 1 To its
+                For i = 0 To its
                     If MonteCarlo Then
                         value = Rnd.NextDouble
                     Else
-                        ' i starts at 1 here, so the draw is (i - 0.5)/(its + 1); its = 4 gives
-                        ' 0.1, 0.3, 0.5, 0.7.
-                        value = i / (its + 1) - 0.5 / (its + 1)
+                        ' Stratified draw (i + 0.5)/(its + 1), as for the other types.
+                        value = (i + 1) / (its + 1) - 0.5 / (its + 1)
                     End If
                     ' Inverse lookup: takes the first value whose cumulative share is at or above
                     ' the draw.
@@ -389,7 +388,7 @@ Public Class cls_Data
                         ' location of Ln(x) and udash as its spread. With the defaults U = 1, P =
                         ' 1: sdash = Ln(1/Sqrt 2) ≈ -0.347 and udash = Sqrt(Ln 2) ≈ 0.833.
                         sdash = Log((U1 ^ 2) / (Sqrt((P1 ^ 2) + (U1 ^ 2))))
-                        udash = Sqrt(Log(1 + (U1 / P1) ^ 2))
+                        udash = Sqrt(Log(1 + (P1 / U1) ^ 2))
                         xmax = LogNormal.Max
                         xmin = LogNormal.Min
                         distData = Nothing
