@@ -1647,6 +1647,38 @@ GoToHere:
     End Function
 
     ''' <summary>
+    ''' Takes in a person arriving in this zone, at set-up (no exit, FromZone is this zone) or
+    ''' through ThroughExit from FromZone. Nothing, when e_RemovePerson let no one go, adds no one.
+    ''' Population, NumPeople and Density are updated together; OUTSIDE has no floor, so its
+    ''' Density stays 0. Through an exit, the person leaves their cell, stands at their point along
+    ''' the exit pushed OffsetDistance into this zone, takes one of this zone's exits, and counts as
+    ''' moved for this step.
+    ''' </summary>
+    Public Sub e_AddPerson(ByVal aPerson As Person, ByVal t As Integer, ByVal FromZone As Zones, ByVal ThroughExit As Exits, ByVal TTAMdata As TTAMAnalysis)
+        If aPerson Is Nothing Then Exit Sub
+        Me.Population.Add(aPerson)
+        Me.NumPeople = Me.NumPeople + 1
+        If Not Me.isOutside Then Me.Density = Me.NumPeople / Me.Area_Nett
+        With aPerson.Egress
+            .CurrentZone = Me
+            .TimeInZone = 0
+            .FromFloor = FromZone.Type = ZoneType.Floor And Not (FromZone Is Me)
+            If ThroughExit Is Nothing Then Exit Sub
+            If .CurrentExitCell IsNot Nothing Then .CurrentExitCell.myZoneCell.People.Remove(aPerson)
+            .CurrentExitCell = Nothing
+            .ExitTowards = Nothing
+            .Moved = True
+            .MoveBackCounter = t
+            .Position.X = ThroughExit.Position.x + Sin(ThroughExit.Orintation) * ThroughExit.Width * .ExitPosition
+            .Position.Y = ThroughExit.Position.y + Cos(ThroughExit.Orintation) * ThroughExit.Width * .ExitPosition
+            If ThroughExit.Vertical Then .Position.X += ThroughExit.OffsetDistance Else .Position.Y += ThroughExit.OffsetDistance
+            .Position.Z = If(Me.Type = ZoneType.Lift, Me.Lift.Z(t), Me.Position.Z)
+        End With
+        aPerson.t(t).Position = aPerson.Egress.Position
+        aPerson.t(t).ZoneType = Me.Type
+        Me.e_AllocateNewExit(aPerson, t, TTAMdata)
+    End Sub
+    ''' <summary>
     ''' Despite the name, this orders by probability P, highest first.
     ''' </summary>
     Private Function e_SortExitbyDistance(ByVal x As PossibleExit, ByVal y As PossibleExit) As Integer

@@ -196,6 +196,7 @@ Imports TTAMdataCls_00
         If Options.Analysis.TimeStepSmk = 0 Then Options.Analysis.TimeStepSmk = 1
         ReDim smk(Options.Analysis.AnalysisTime / Options.Analysis.TimeStepSmk)
         ReDim Lift.Z(Options.Analysis.AnalysisTime / Options.Analysis.TimeStepSmk)
+        ReDim DeltaP(UBound(smk)) : ReDim DeltaD(UBound(smk)) : ReDim DeltaQueuing(UBound(smk))
 
         Manual = ManuallyCreated
         ' Lift cars start docked with an empty call list.
