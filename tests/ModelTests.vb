@@ -120,4 +120,82 @@ Public Class ModelTests
         Assert.InRange(kJ, 159500, 160001)
         Assert.InRange(H.kJ_EndofSS, 59500, 60500)
     End Sub
+
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub Fire_FollowsTheHeatReleaseItsDataGive_UntilItsStopTime(ByVal BuildingQRA As Boolean)
+        ' Both give 10 kW/s for 100 s, then 1000 kW: as dQ per smoke step, or as a file of t, Q.
+        Dim F As New HRRS(Opts, Nothing) With {.Name = "FIRE", .Q_UnitArea = 500, .FireStopTime = 250, .BuildingQRAData = BuildingQRA}
+        If BuildingQRA Then
+            F.dQ = Enumerable.Range(0, 601).Select(Function(i) If(i >= 1 And i <= 200, 5.0F, 0.0F)).ToArray
+        Else
+            F.FilePath = IO.Path.GetTempFileName
+            IO.File.WriteAllText(F.FilePath, "time (s), HRR (kW)" & vbLf & "0, 0" & vbLf & "100, 1000" & vbLf & "200, 1000" & vbLf)
+        End If
+        Dim H As HRRS = Room(0, F).MyHRR
+        Assert.Equal(500, H.Fire(100).Q, 2)
+        Assert.Equal(1000, H.Fire(400).Q, 2)
+        Assert.Equal(700, H.Fire(400).Qp, 2)
+        Assert.Equal(0, H.Fire(500).Q)
+    End Sub
+
+    <Theory>
+    <InlineData(Vents.When_.Temperature, 0)>
+    <InlineData(Vents.When_.Time, 40)>
+    Public Sub Sprinkler_GoesOffWhenItsCeilingJetOrTimeComes_ThenTheFireGrowsNoMore(ByVal Type As Vents.When_, ByVal Value As Single)
+        Dim F As HRRS = Fire()
+        F.ActivationType = Type : F.ActivationValue = Value
+        F.Spk.Availible = True : F.Spk.CeilingJetTempActivationK = 341 : F.Spk.LimitSmkTemp = True
+        Dim R As Zones = Room(0, F)
+        Dim H As HRRS = R.MyHRR
+        Dim t As Integer = 0
+        Do
+            t += 1
+            R.s_LayerCalc(t)
+        Loop Until H.Spk.Activated Or t = 300
+        Assert.Equal(t * Opts.Analysis.TimeStepSmk, H.Spk.SpkActivationTime)
+        ' Alpert's jet above the fire: the layer plus 16.9 Q^(2/3) / H^(5/3).
+        Dim JetBefore As Single = R.smk(t - 1).K + 16.9 * H.Fire(t - 1).Q ^ (2 / 3) / 3 ^ (5 / 3)
+        If Type = Vents.When_.Time Then
+            Assert.Equal(80, t)
+        Else
+            Assert.True(H.Spk.Temp >= 341 And JetBefore < 341)
+        End If
+        For i = t + 1 To UBound(H.Fire)
+            Assert.Equal(H.Fire(t).Q, H.Fire(i).Q)
+        Next
+        For i = t + 1 To t + 40
+            R.s_LayerCalc(i)
+            Assert.True(R.smk(i).K <= 341.01)
+        Next
+    End Sub
+
+    <Theory>
+    <InlineData(True, True)>
+    <InlineData(False, True)>
+    <InlineData(False, False)>
+    Public Sub Flashover_ComesAtItsManualTimeOrWhenTheLayerReaches600C_ThenTheFloorBurns(ByVal Manual As Boolean, ByVal Modelled As Boolean)
+        Opts.Smoke.ModelFlashover = Modelled
+        Dim F As HRRS = Fire()
+        F.Alpha = 0.1876 : F.m2_Max = 20 : F.Manual_Flashover = Manual : F.Manual_FlashTime_Sec = 30
+        Dim R As Zones = Room(0, F)
+        Dim H As HRRS = R.MyHRR
+        For t = 1 To UBound(R.smk)
+            R.s_LayerCalc(t)
+        Next
+        Dim Hot As Integer = Array.FindIndex(R.smk, Function(L) L.K >= 873)
+        Assert.Equal(Manual Or Modelled, H.FlashedOver)
+        If Manual Then
+            Assert.Equal(30, H.FlashedOverTime)
+        ElseIf Modelled Then
+            Assert.Equal(Hot * Opts.Analysis.TimeStepSmk, H.FlashedOverTime)
+        Else
+            Assert.True(Hot > 0)
+            Return
+        End If
+        Dim After As Integer = H.FlashedOverTime / Opts.Analysis.TimeStepSmk + 1
+        Assert.Equal(500 * R.Area_Nett, H.Fire(After).Q, 0)
+        Assert.True(H.Fire(After - 1).Q < H.Fire(After).Q)
+    End Sub
 End Class
