@@ -134,6 +134,7 @@ Public Class ModelTests
             IO.File.WriteAllText(F.FilePath, "time (s), HRR (kW)" & vbLf & "0, 0" & vbLf & "100, 1000" & vbLf & "200, 1000" & vbLf)
         End If
         Dim H As HRRS = Room(0, F).MyHRR
+        If Not BuildingQRA Then IO.File.Delete(F.FilePath)
         Assert.Equal(500, H.Fire(100).Q, 2)
         Assert.Equal(1000, H.Fire(400).Q, 2)
         Assert.Equal(700, H.Fire(400).Qp, 2)
