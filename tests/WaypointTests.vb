@@ -86,14 +86,15 @@ Public Class WaypointTests
 
     ''' <summary>
     ''' Outlines as x, y pairs: a U open at the top (concave), a square with a 2 m blockage cut in as
-    ''' z_InitializeBlockages does (a keyhole from (0,0), the hole turning the other way), and a
-    ''' square listed clockwise.
+    ''' z_InitializeBlockages does (a keyhole from (0,0), the hole turning the other way), a 2 m
+    ''' column, and a 10 m square listed clockwise.
     ''' </summary>
     Private Shared Function Outline(ByVal Name As String) As List(Of Areas.Coordinate)
         Dim XY() As Single
         Select Case Name
             Case "U" : XY = {0, 0, 6, 0, 6, 6, 4, 6, 4, 2, 2, 2, 2, 6, 0, 6}
             Case "keyhole" : XY = {0, 0, 4, 4, 4, 6, 6, 6, 6, 4, 4, 4, 0, 0, 10, 0, 10, 10, 0, 10}
+            Case "column" : XY = {0, 0, 0, 2, 2, 2, 2, 0}
             Case Else : XY = {0, 0, 0, 10, 10, 10, 10, 0}
         End Select
         Dim Points As New List(Of Areas.Coordinate)
@@ -121,12 +122,11 @@ Public Class WaypointTests
     End Sub
 
     ''' <summary>
-    ''' The floor's triangles cover the outline: their areas add up to its area (for the keyhole,
-    ''' the square less the blockage) and each lies inside it.
+    ''' The floor's triangles cover the outline: their areas add up to its area and each lies
+    ''' inside it.
     ''' </summary>
     <Theory>
     <InlineData("U", 28)>
-    <InlineData("keyhole", 96)>
     <InlineData("clockwise", 100)>
     Public Sub TrianglesCoverTheOutline(ByVal Name As String, ByVal Expected As Single)
         Dim Plan As New Areas With {.Coordinates = Outline(Name)}
@@ -137,6 +137,28 @@ Public Class WaypointTests
         Assert.Equal(Plan.Indices.Length, V.Length)
         For i = 0 To V.Length / 2 - 1 Step 3
             Assert.True(Areas.IsPointInsidePolygon(Polygon, (V(i).x + V(i + 1).x + V(i + 2).x) / 3, (V(i).y + V(i + 1).y + V(i + 2).y) / 3))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A 2 m square zone standing in a 10 m square floor is cut out of it as a blockage: the
+    ''' floor's gross area is 100 m², its net area 96 m², and none of its triangles lies on the
+    ''' blockage.
+    ''' </summary>
+    <Fact>
+    Public Sub ABlockageIsCutOutOfTheFloor()
+        Dim R As New Zones(Opts, False, False) With {.Name = "ROOM", .Type = Zones.ZoneType.Floor, .Height = 3, .MyArea_Ref = "ROOM"}
+        Dim B As New Zones(Opts, False, False) With {.Name = "COLUMN", .Type = Zones.ZoneType.Floor, .Height = 3, .MyArea_Ref = "COLUMN"}
+        B.Position.X = 4 : B.Position.Y = 4
+        Dim AllAreas() As Areas = {New Areas With {.Name = "ROOM", .Coordinates = Outline("square")}, New Areas With {.Name = "COLUMN", .Coordinates = Outline("column")}}
+        R.z_InitializeArea(AllAreas) : B.z_InitializeArea(AllAreas)
+        R.z_InitiliseZoneMesh(AllAreas, {R, B})
+        Assert.Equal(100, R.Area_Gross, 3)
+        Assert.Equal(96, R.Area_Nett, 3)
+        Dim V = R.MyArea.VerticesNotserilised
+        For i = 0 To V.Length / 2 - 1 Step 3
+            Dim X As Single = (V(i).x + V(i + 1).x + V(i + 2).x) / 3, Y As Single = (V(i).y + V(i + 1).y + V(i + 2).y) / 3
+            Assert.False(X > 4 And X < 6 And Y > 4 And Y < 6)
         Next
     End Sub
 
