@@ -46,7 +46,7 @@ Public Class WaypointTests
     ''' every cell sees the door: its TD is the straight distance and its heading has a part
     ''' towards the door. In the L the upper arm's cells do not, and their TD goes round the corner;
     ''' in the square with a wall, TD where the door is hidden is no shorter than the way round the
-    ''' wall's end.
+    ''' wall's end. All the while they stand on one cell only.
     ''' </summary>
     <Theory>
     <InlineData("square")>
@@ -81,6 +81,8 @@ Public Class WaypointTests
                 P.Egress.Position.X += Math.Sin(P.Egress.CurrentExitCell.DirectionChosen) * 0.5
                 P.Egress.Position.Y += Math.Cos(P.Egress.CurrentExitCell.DirectionChosen) * 0.5
             Next
+            Assert.Equal(1, R.AllCells.Sum(Function(Z) Z.Density))
+            Assert.Contains(P, P.Egress.CurrentExitCell.myZoneCell.People)
         Next
     End Sub
 
