@@ -3,6 +3,15 @@
 ''' </summary>
 Public Class frmMain
 
+    ''' <summary>
+    ''' The program's analysis options, edited by Tools > Options.
+    ''' </summary>
+    Public Options As New TTAMdataCls_00.cls_Options
+    ''' <summary>
+    ''' The 3D view; the options dialog hands it the options on OK.
+    ''' </summary>
+    Public DirectX_ As Object ' Replaced by the view's DirectXClass.
+
     Private Sub mnu_Open_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Open.Click
         Using dlg As New OpenFileDialog
             dlg.Filter = "Case files (*.txt)|*.txt|All files (*.*)|*.*"
@@ -36,6 +45,15 @@ Public Class frmMain
 
     Private Sub mnu_Exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Exit.Click
         Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' The dialog stores its edits in Options on OK; Restore gives back the defaults.
+    ''' </summary>
+    Private Sub mnu_Options_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Options.Click
+        Dim frmOptions As New frm_Options(Me, Options)
+        frmOptions.ShowDialog()
+        If frmOptions.Restore Then Options = New TTAMdataCls_00.cls_Options
     End Sub
 
     Private Sub mnu_LicensePeriod_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_LicensePeriod.Click
