@@ -9,7 +9,8 @@ Public Class frm_Distribution
 
     ''' <summary>
     ''' The Parameters fields each type reads, each with its label, in DistributionType order.
-    ''' Discrete reads its table of values and hits instead; Preloaded reads nothing.
+    ''' Discrete reads its table of values and hits instead. Preloaded (values loaded, not
+    ''' defined) is not offered.
     ''' </summary>
     Private Shared ReadOnly TypeParameters()() As String = { _
         ({"U", "Mean", "P", "Standard deviation", "Min", "Lowest value", "Max", "Highest value"}), _
@@ -19,7 +20,7 @@ Public Class frm_Distribution
         ({"b", "Mode b", "Offset", "Offset", "Min", "Lowest value", "Max", "Highest value"}), _
         ({"Min", "Lowest value", "Max", "Highest value"}), _
         ({"Minimum", "Minimum", "MostLikely", "Most likely", "Maximum", "Maximum", "Offset", "Offset", "Min", "Lowest value", "Max", "Highest value"}), _
-        New String() {}, New String() {}}
+        New String() {}}
 
     ''' <summary>
     ''' FixedName keeps the name of a distribution that the options hold under its own field.
@@ -30,7 +31,7 @@ Public Class frm_Distribution
         Options = Options_
         txt_Name.Text = Distribution.Name
         txt_Name.ReadOnly = FixedName
-        cmb_Type.Items.AddRange([Enum].GetNames(GetType(cls_Data.cls_Distribution_.DistributionType)))
+        cmb_Type.Items.AddRange([Enum].GetNames(GetType(cls_Data.cls_Distribution_.DistributionType)).Take(TypeParameters.Length).ToArray)
         cmb_Type.SelectedIndex = Distribution.Type
         ShowValues()
     End Sub
