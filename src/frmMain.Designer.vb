@@ -27,6 +27,8 @@ Partial Class frmMain
         Me.mnu_Open = New System.Windows.Forms.ToolStripMenuItem
         Me.mnu_Save = New System.Windows.Forms.ToolStripMenuItem
         Me.mnu_Exit = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnu_Analysis = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnu_Run = New System.Windows.Forms.ToolStripMenuItem
         Me.mnu_Help = New System.Windows.Forms.ToolStripMenuItem
         Me.mnu_LicensePeriod = New System.Windows.Forms.ToolStripMenuItem
         Me.txt_Input = New System.Windows.Forms.TextBox
@@ -35,7 +37,7 @@ Partial Class frmMain
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnu_File, Me.mnu_Help})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnu_File, Me.mnu_Analysis, Me.mnu_Help})
         Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.MenuStrip1.Size = New System.Drawing.Size(984, 24)
@@ -61,6 +63,17 @@ Partial Class frmMain
         '
         Me.mnu_Exit.Name = "mnu_Exit"
         Me.mnu_Exit.Text = "E&xit"
+        '
+        'mnu_Analysis
+        '
+        Me.mnu_Analysis.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnu_Run})
+        Me.mnu_Analysis.Name = "mnu_Analysis"
+        Me.mnu_Analysis.Text = "&Analysis"
+        '
+        'mnu_Run
+        '
+        Me.mnu_Run.Name = "mnu_Run"
+        Me.mnu_Run.Text = "&Run"
         '
         'mnu_Help
         '
@@ -106,6 +119,8 @@ Partial Class frmMain
     Friend WithEvents mnu_Open As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnu_Save As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnu_Exit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Analysis As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Run As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnu_Help As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnu_LicensePeriod As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents txt_Input As System.Windows.Forms.TextBox

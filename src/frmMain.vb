@@ -3,6 +3,8 @@
 ''' </summary>
 Public Class frmMain
 
+    Public Options As New TTAMdataCls_00.cls_Options
+
     Private Sub mnu_Open_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Open.Click
         Using dlg As New OpenFileDialog
             dlg.Filter = "Case files (*.txt)|*.txt|All files (*.*)|*.*"
@@ -32,6 +34,22 @@ Public Class frmMain
     Public Sub SaveCase(ByVal FileName As String)
         My.Computer.FileSystem.WriteAllText(FileName, txt_Input.Text, False)
         My.Application.FileName = FileName
+    End Sub
+
+    ''' <summary>
+    ''' Runs the case in the editor with the program's options; a mistake in the case is shown
+    ''' and the editor is left as it is.
+    ''' </summary>
+    Private Sub mnu_Run_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Run.Click
+        Try
+            Dim Analysis As New TTAMAnalysis
+            Me.Cursor = Cursors.WaitCursor
+            Analysis.Run(txt_Input.Text, Options)
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Case")
+        Finally
+            Me.Cursor = Cursors.Default
+        End Try
     End Sub
 
     Private Sub mnu_Exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Exit.Click

@@ -7,6 +7,11 @@ Public Module mod_TTAMRun
     ''' dialog makes a fresh list when that option is switched on.
     ''' </summary>
     Public OldWaypoints As List(Of Exits.Waypoints)
+    ''' <summary>
+    ''' The last analysis run, which the view draws, and how many people it holds.
+    ''' </summary>
+    Public TTAMdata_Result As TTAMAnalysis
+    Public TotalPeopleToDraw As Integer
 
     ''' <summary>
     ''' The signed area of the triangle: positive when the points turn anticlockwise (x right, y

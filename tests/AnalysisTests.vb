@@ -1,0 +1,56 @@
+''' <summary>
+''' Running an analysis from the text of a case, as Analysis > Run does.
+''' </summary>
+<Collection("Model")>
+Public Class AnalysisTests
+
+    Friend Shared Function RunExample() As TTAMAnalysis
+        Dim Analysis As New TTAMAnalysis
+        Dim Options As New TTAMdataCls_00.cls_Options
+        Options.Analysis.AnalysisTime = 240
+        Analysis.Run(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../examples/Office.txt")), Options)
+        Return Analysis
+    End Function
+
+    <Fact>
+    Public Sub ExampleCase_EveryoneEndsOutside_AndTheFireZoneFillsWithSmoke()
+        Dim Analysis As TTAMAnalysis = RunExample()
+        Assert.Same(Analysis, TTAMdata_Result)
+        Assert.Equal(30, TTAMAnalysis.People.Count)
+        Assert.True(TTAMAnalysis.People.All(Function(P) P.Egress.CurrentZone Is TTAMAnalysis.Outside))
+        Dim Floor1 As Zones = Analysis.AllZones.Single(Function(Z) Z.Name = "Floor1")
+        Assert.Equal(3, Floor1.smk(0).m)
+        Assert.True(Floor1.smk(60).m < Floor1.smk(0).m)
+        Assert.True(Floor1.smk(Analysis.LastStep).m < Floor1.smk(60).m)
+    End Sub
+
+    <Theory>
+    <InlineData("ZONE Z1 Type=Floor Colour=Red", "Line 2: no field Colour")>
+    <InlineData("EXIT D1 Width=wide", "Line 2: ")>
+    <InlineData("ZONE Z1 EXIT=D1,OUTSIDE", "Line 2: EXIT=exit,zone,offset,direction")>
+    <InlineData("WALL Nowhere 0,0 1,1", "Line 2: no area Nowhere")>
+    Public Sub CaseLineWithAMistake_IsRefusedNamingItsLine(ByVal BadLine As String, ByVal Message As String)
+        Dim Analysis As New TTAMAnalysis
+        Dim ex = Assert.Throws(Of FormatException)(Sub() Analysis.Run("AREA A1 0,0 10,0 10,10 0,10" & vbCrLf & BadLine, New TTAMdataCls_00.cls_Options))
+        Assert.StartsWith(Message, ex.Message)
+    End Sub
+
+    <Fact>
+    Public Sub CaseFields_ReachIntoPartsAndTakeRepeatedZoneKeys()
+        Dim Analysis As New TTAMAnalysis
+        Analysis.Run("' a comment" & vbLf & vbLf & "AREA A1 0,0 10,0 10,10 0,10" & vbLf & "WALL A1 2,2 2,8" & vbLf &
+                     "VENT V1 Nat.m2_vent=2.5 Position.Z=1" & vbLf &
+                     "ZONE Z1 Type=Floor MyArea_Ref=A1 Height=3 VENT=V1,OUTSIDE,2,North BLOCKAGE=B1 EXIT=D1,OUTSIDE,1,East,A1,0.5,0.5", New TTAMdataCls_00.cls_Options)
+        Assert.Equal(2.5, Analysis.AllVents.Single.Nat.m2_vent)
+        Assert.Equal(1, Analysis.AllVents.Single.Position.Z)
+        Dim Z1 As Zones = Analysis.AllZones.Single(Function(Z) Z.Name = "Z1")
+        Assert.Equal(Zones.ZoneType.Floor, Z1.Type)
+        Assert.Equal("V1", Z1.MyVents.Single.myLandE.VentName)
+        Assert.Equal(Vents.VentLocation_Data.OutsideDirection.North, Z1.MyVents.Single.myLandE.Direction)
+        Assert.Equal({"B1"}, Z1.MyBlockages_Ref)
+        Assert.Equal("A1", Z1.ExitTo_.Single.WallName)
+        Assert.Equal(Exits.ExitData.OutsideDirection.East, Z1.ExitTo_.Single.Direction)
+        Assert.Single(Analysis.AllAreas.Single.WallCoordinates)
+    End Sub
+
+End Class
