@@ -69,13 +69,13 @@ Partial Public Class DirectXClass
             Case Keys.A : UpDown = UpDown + Inr * 50 'A
             Case Keys.Add
                 ' With Shift held, plus and Delete swap their zoom direction.
-                If sender.Modifiers.ShiftKey = Windows.Forms.Keys.Shift Then
+                If e.Modifiers = Windows.Forms.Keys.Shift Then
                     ZoomZ = ZoomZ - Inr 'Zoom
                 Else
                     ZoomZ = ZoomZ + Inr 'Zoom
                 End If
             Case Keys.Delete
-                If sender.Modifiers.Shift = Windows.Forms.Keys.Shift Then
+                If e.Modifiers = Windows.Forms.Keys.Shift Then
                     ZoomZ = ZoomZ + Inr 'Zoom
                 Else
                     ZoomZ = ZoomZ - Inr 'Zoom

@@ -6,6 +6,10 @@
 ''' </summary>
 <Serializable()> Public Class TTAMAnalysis
     Public TTAM_rnd As New Random
+    ''' <summary>
+    ''' Every zone of the building, OUTSIDE among them.
+    ''' </summary>
+    Public AllZones() As Zones
     Public Shared Outside As Zones
     Public Shared People As New List(Of Person)
     ''' <summary>

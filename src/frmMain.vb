@@ -3,6 +3,48 @@
 ''' </summary>
 Public Class frmMain
 
+    Public Options As New TTAMdataCls_00.cls_Options
+    ''' <summary>
+    ''' The 3D view of the result in pic_DirectX; the options dialog hands it the options it sets.
+    ''' </summary>
+    Public DirectX_ As DirectXClass
+
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        DirectX_ = New DirectXClass(Me, pic_DirectX, cmb_Zone, trk_Time, trk_Clipper, Options)
+        DirectX_.InitializeGraphics()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the result of the analysis just run, TTAMdata_Result: the zone list ("(all zones)" and
+    ''' each zone inside the building) and the time steps 0 to the last; choosing the first entry
+    ''' frames the whole building and draws it.
+    ''' </summary>
+    Public Sub ShowResult()
+        cmb_Zone.Items.Clear()
+        cmb_Zone.Items.Add("(all zones)")
+        For Each Zone_ In TTAMdata_Result.AllZones
+            If Not Zone_.isOutside Then cmb_Zone.Items.Add(Zone_.Name)
+        Next
+        trk_Time.Maximum = Options.Analysis.AnalysisTime / Options.Analysis.TimeStepSmk
+        cmb_Zone.SelectedIndex = 0
+    End Sub
+
+    ''' <summary>
+    ''' Another zone: the view frames it and draws it.
+    ''' </summary>
+    Private Sub cmb_Zone_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmb_Zone.SelectedIndexChanged
+        If DirectX_ Is Nothing Then Exit Sub
+        DirectX_.LookAt_Set()
+        DirectX_.Render(cmb_Zone.SelectedItem)
+    End Sub
+
+    ''' <summary>
+    ''' Another time, clipping or plan image setting: the view draws again.
+    ''' </summary>
+    Private Sub View_Changed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles trk_Time.ValueChanged, trk_Clipper.ValueChanged, chk_RenderImage.CheckedChanged
+        If DirectX_ IsNot Nothing Then DirectX_.Render(cmb_Zone.SelectedItem)
+    End Sub
+
     Private Sub mnu_Open_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Open.Click
         Using dlg As New OpenFileDialog
             dlg.Filter = "Case files (*.txt)|*.txt|All files (*.*)|*.*"

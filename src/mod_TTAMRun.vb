@@ -7,6 +7,18 @@ Public Module mod_TTAMRun
     ''' dialog makes a fresh list when that option is switched on.
     ''' </summary>
     Public OldWaypoints As List(Of Exits.Waypoints)
+    ''' <summary>
+    ''' The result of the last analysis run, which the 3D view draws; Nothing before any run.
+    ''' </summary>
+    Public TTAMdata_Result As TTAMAnalysis
+    ''' <summary>
+    ''' The case (iteration) of the run whose result is shown; Nothing while there is none.
+    ''' </summary>
+    Public SelectedCase As Integer?
+    ''' <summary>
+    ''' Everyone in the result. Above Options.Egress.txtMaxPopulation the view draws each as a box.
+    ''' </summary>
+    Public TotalPeopleToDraw As Integer
 
     ''' <summary>
     ''' The signed area of the triangle: positive when the points turn anticlockwise (x right, y
