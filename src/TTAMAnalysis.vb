@@ -108,6 +108,7 @@
             If Options.Egress.StopAnalysisWhenAllOutside AndAlso People.All(Function(P) P.Egress.CurrentZone Is Outside Or P.Tenability.Fatal) Then Exit For
         Next
         TTAMdata_Result = Me
+        SelectedCase = 0
         TotalPeopleToDraw = People.Count
     End Sub
 

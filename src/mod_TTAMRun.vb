@@ -8,9 +8,16 @@ Public Module mod_TTAMRun
     ''' </summary>
     Public OldWaypoints As List(Of Exits.Waypoints)
     ''' <summary>
-    ''' The last analysis run, which the view draws, and how many people it holds.
+    ''' The result of the last analysis run, which the 3D view draws; Nothing before any run.
     ''' </summary>
     Public TTAMdata_Result As TTAMAnalysis
+    ''' <summary>
+    ''' The case (iteration) of the run whose result is shown; Nothing while there is none.
+    ''' </summary>
+    Public SelectedCase As Integer?
+    ''' <summary>
+    ''' Everyone in the result. Above Options.Egress.txtMaxPopulation the view draws each as a box.
+    ''' </summary>
     Public TotalPeopleToDraw As Integer
 
     ''' <summary>
