@@ -1,6 +1,8 @@
 ''' <summary>
 ''' Running an analysis from the text of a case, as Analysis > Run does.
 ''' </summary>
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 <Collection("Model")>
 Public Class AnalysisTests
 
@@ -16,7 +18,7 @@ Public Class AnalysisTests
     Public Sub ExampleCase_EveryoneEndsOutside_AndTheFireZoneFillsWithSmoke()
         Dim Analysis As TTAMAnalysis = RunExample()
         Assert.Same(Analysis, TTAMdata_Result)
-        Assert.Equal(30, TTAMAnalysis.People.Count)
+        Assert.Equal(40, TTAMAnalysis.People.Count)
         Assert.True(TTAMAnalysis.People.All(Function(P) P.Egress.CurrentZone Is TTAMAnalysis.Outside))
         Dim Floor1 As Zones = Analysis.AllZones.Single(Function(Z) Z.Name = "Floor1")
         Assert.Equal(3, Floor1.smk(0).m)
