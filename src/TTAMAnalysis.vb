@@ -60,6 +60,9 @@
             aZone.z_InitiliseZoneMesh(AllAreas, AllZones)
             aZone.z_InitializeExits(AllExits, AllZones, AllAreas, False, Me)
             aZone.z_InitializeCells(False, Me)
+        Next
+        ' An exit's nearest cells reach into the cells of the zone it leads to.
+        For Each aZone In AllZones
             For Each anExit In aZone.MyExits
                 anExit.SetExitWayPoints(aZone, Me)
                 anExit.SetNearestCellsToExit(aZone)
@@ -89,19 +92,26 @@
                 aZone.s_LayerCalc(t)
                 If aZone.LiftCar Then aZone.e_MoveLift(t)
             Next
+            ' People walk every TimeStepEgressInteger smoke steps, each walk covering that time;
+            ' between walks they stand where they were.
+            Dim EgressStep As Boolean = t Mod Options.Analysis.TimeStepEgressInteger = 0
             For Each aPerson In People
-                aPerson.Egress.Moved = False
                 aPerson.Egress.TimeInZone += dt
-                e_CalcGetClosetWaypoint(aPerson, t)
+                If EgressStep Then
+                    aPerson.Egress.Moved = False
+                    e_CalcGetClosetWaypoint(aPerson, t)
+                Else
+                    aPerson.t(t) = aPerson.t(t - 1)
+                End If
             Next
             For Each aZone In AllZones
                 For Each anExit In aZone.MyExits
                     anExit.SwitchOnOffVent(t)
-                    anExit.CalcWeightedAngle(t, Me)
+                    If EgressStep Then anExit.CalcWeightedAngle(t, Me)
                 Next
             Next
             For Each aZone In AllZones
-                aZone.e_MovePeople(t, Me)
+                If EgressStep Then aZone.e_MovePeople(t, Me)
                 aZone.e_RecordPersonLocation(t, Me)
                 aZone.t_AddDose(t)
             Next

@@ -26,6 +26,25 @@ Public Class AnalysisTests
         Assert.True(Floor1.smk(Analysis.LastStep).m < Floor1.smk(60).m)
     End Sub
 
+    ''' <summary>
+    ''' People walk and pass doors once every TimeStepEgressInteger smoke steps, each time for that
+    ''' long, so the crowd leaves a room as fast whatever that step: 1 m door, 50 people, 60 s.
+    ''' </summary>
+    <Fact>
+    Public Sub CrowdLeavesAsFast_WhateverTheEgressStep()
+        Dim Left(2) As Integer
+        For Each EgressInteger In {1, 2}
+            Dim Options As New TTAMdataCls_00.cls_Options
+            Options.Analysis.AnalysisTime = 60
+            Options.Analysis.TimeStepEgressInteger = EgressInteger
+            Call New TTAMAnalysis().Run("AREA A1 0,0 10,0 10,10 0,10" & vbLf & "EXIT D1 ExitType=Door Width=1" & vbLf &
+                         "ZONE Z1 Type=Floor MyArea_Ref=A1 Height=3 InitialPopulation=50 EXIT=D1,OUTSIDE,5,East", Options)
+            Left(EgressInteger) = TTAMAnalysis.Outside.DeltaP(120)
+        Next
+        Assert.InRange(Left(1), 20, 45)
+        Assert.InRange(Left(2), Left(1) * 0.8, Left(1) * 1.2)
+    End Sub
+
     <Theory>
     <InlineData("ZONE Z1 Type=Floor Colour=Red", "Line 2: no field Colour")>
     <InlineData("EXIT D1 Width=wide", "Line 2: ")>
