@@ -111,7 +111,8 @@
                 Next
             Next
             For Each aZone In AllZones
-                If EgressStep Then aZone.e_MovePeople(t, Me)
+                ' A shaft's people ride in its car, which takes them through the shaft's exits.
+                If EgressStep And aZone.Type <> Zones.ZoneType.LiftShaft Then aZone.e_MovePeople(t, Me)
                 aZone.e_RecordPersonLocation(t, Me)
                 aZone.t_AddDose(t)
             Next

@@ -45,6 +45,23 @@ Public Class AnalysisTests
         Assert.InRange(Left(2), Left(1) * 0.8, Left(1) * 1.2)
     End Sub
 
+    ''' <summary>
+    ''' A lift shaft gets its car, which rises to the calling floor and brings its people down.
+    ''' </summary>
+    <Fact>
+    Public Sub LiftShaft_CarFetchesPeopleFromTheUpperFloor()
+        Dim Analysis As New TTAMAnalysis
+        Dim Options As New TTAMdataCls_00.cls_Options
+        Options.Analysis.AnalysisTime = 120
+        Analysis.Run("AREA F2 0,0 10,0 10,10 0,10" & vbLf & "EXIT L1 ExitType=Door Width=1.2" & vbLf &
+                     "ZONE Floor2 Type=Floor MyArea_Ref=F2 Position.Z=3 Height=3 InitialPopulation=3 EXIT=L1,Shaft,4,West" & vbLf &
+                     "ZONE Shaft Type=LiftShaft Position.X=-2 Position.Y=3 Length=2 Width=2 Height=6 Lift.Speed=1 Lift.TimeToMaxSpeed=1 Lift.TimeDoorsOpen=2 EXIT=L1,OUTSIDE,0,West", Options)
+        Dim Car As Zones = Analysis.AllZones.Single(Function(Z) Z.LiftCar)
+        Assert.Same(Car, Analysis.AllZones.Single(Function(Z) Z.Name = "Shaft").Lift.myLift)
+        Assert.Equal(3, Car.Lift.Z.Max)
+        Assert.Equal(3, TTAMAnalysis.Outside.Population.Count)
+    End Sub
+
     <Theory>
     <InlineData("ZONE Z1 Type=Floor Colour=Red", "Line 2: no field Colour")>
     <InlineData("EXIT D1 Width=wide", "Line 2: ")>
