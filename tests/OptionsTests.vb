@@ -26,12 +26,13 @@ Public Class OptionsTests
     End Sub
 
     ''' <summary>
-    ''' A main window that My.Application knows as its main form, as the running program has.
+    ''' The main window, shown (with its view), that My.Application knows as its main form, as the
+    ''' running program has.
     ''' </summary>
     Private Shared Function MainWindow() As frmMain
         Dim Main As New frmMain
         GetType(ApplicationServices.WindowsFormsApplicationBase).GetProperty("MainForm", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(Global.TTAM.My.MyProject.Application, Main)
-        Main.DirectX_ = New With {.Options = CType(Nothing, cls_Options)}
+        Main.Show()
         Return Main
     End Function
 
@@ -39,6 +40,7 @@ Public Class OptionsTests
     Public Sub ToolsOptions_OKStoresTypedValues_RestoreGivesBackDefaults()
         Using Main = MainWindow()
             Dim Options = Main.Options
+            Main.DirectX_.Options = Nothing
             WhenShown(Function(f) TypeOf f Is frm_Options, Sub(f)
                                                                Dim Dlg As frm_Options = f
                                                                Dlg.txt_TimeStep.Text = "0.25"
@@ -74,6 +76,7 @@ Public Class OptionsTests
             Main.mnu_Options.PerformClick()
             Assert.NotSame(Options, Main.Options)
             Assert.Equal(0.5F, Main.Options.Analysis.TimeStepSmk)
+            Assert.Same(Main.Options, Main.DirectX_.Options)
         End Using
     End Sub
 

@@ -1,0 +1,89 @@
+Imports System.Windows.Forms
+Imports TTAMdataCls_00
+
+''' <summary>
+''' The 3D view in the main window, drawing the result of the example case; what a frame drew is
+''' read from the DirectX stand-in's record.
+''' </summary>
+<Collection("Forms")>
+Public Class ViewTests
+    Private Opts As New cls_Options
+    Private Data As TTAMAnalysis
+
+    ''' <summary>
+    ''' Runs the example case (Floor1 with 30 people, Store with 10) and shows the result in a main
+    ''' window, as Analysis > Run does.
+    ''' </summary>
+    Private Function ShowBuilding() As frmMain
+        Data = AnalysisTests.RunExample()
+        Opts = Data.Options
+        Dim Main As frmMain = ShowMain()
+        Main.ShowResult()
+        Return Main
+    End Function
+
+    ''' <summary>
+    ''' The main window, shown; the view reads its controls through My.Application.frmMain, as in
+    ''' the program.
+    ''' </summary>
+    Private Function ShowMain() As frmMain
+        Dim Main As New frmMain With {.Options = Opts}
+        GetType(Microsoft.VisualBasic.ApplicationServices.WindowsFormsApplicationBase).GetProperty("MainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Global.TTAM.My.MyProject.Application, Main)
+        Main.Show()
+        Return Main
+    End Function
+
+    <Fact>
+    Public Sub ChosenTime_DrawsThatTimesPeopleAndTime()
+        Using Main = ShowBuilding()
+            Dim Device = Main.DirectX_.Device
+            Dim Last As Integer = Main.trk_Time.Maximum
+            Assert.Equal(480, Last)
+            Assert.Equal({"(all zones)", "Floor1", "Store"}, Main.cmb_Zone.Items.Cast(Of String))
+            Main.trk_Time.Value = Last
+            Dim Empty As Integer = Device.DrawSubsetCount
+            Assert.Equal(0, Data.AllZones(1).Pop_t(Last).Count + Data.AllZones(2).Pop_t(Last).Count)
+            Assert.Contains("240.00 Sec", Device.TextDrawn)
+            For Each t In {40, 80}
+                Main.trk_Time.Value = t
+                Dim People As Integer = Data.AllZones(1).Pop_t(t).Count + Data.AllZones(2).Pop_t(t).Count
+                Assert.InRange(People, 1, 39)
+                ' The stand-in's person mesh has one subset and one material, drawn as two subsets.
+                Assert.Equal(2 * People, Device.DrawSubsetCount - Empty)
+                Assert.Equal({Format(t / 2, "000.00") & " Sec"}, Device.TextDrawn)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChosenZone_DrawsOnlyThatZone()
+        Using Main = ShowBuilding()
+            Main.Options.General.AllAxisOnOff = False
+            Dim Device = Main.DirectX_.Device
+            Main.trk_Time.Value = 40
+            Dim All As Integer = Device.DrawSubsetCount
+            Main.cmb_Zone.SelectedItem = "Floor1"
+            Dim Room1 As Integer = Device.DrawSubsetCount
+            Main.cmb_Zone.SelectedItem = "Store"
+            Dim Room2 As Integer = Device.DrawSubsetCount
+            Assert.Equal(All, Room1 + Room2)
+            Assert.True(Room1 > 0 And Room2 > 0)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Plus zooms in and Delete out; with Shift held they swap.
+    ''' </summary>
+    <Theory>
+    <InlineData(Keys.Add, 1)>
+    <InlineData(Keys.Add Or Keys.Shift, -1)>
+    <InlineData(Keys.Delete, -1)>
+    <InlineData(Keys.Delete Or Keys.Shift, 1)>
+    Public Sub ZoomKeys(ByVal Key As Keys, ByVal Direction As Integer)
+        Using Main = ShowMain()
+            Main.ActiveControl = Main.trk_Time
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {New KeyEventArgs(Key)})
+            Assert.Equal(Direction * 0.025F, Main.DirectX_.ZoomZ)
+        End Using
+    End Sub
+End Class
