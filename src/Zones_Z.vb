@@ -822,7 +822,7 @@ BlockFound:
                 GoTo OtherThing
             End If
             For Each distribution In Options.Egress.Distributions
-                If UCase(distribution.Name) = t_preDist Then
+                If UCase(distribution.Name) = UCase(t_preDist) Then
                     For Each aPerson In Me.Population
                         aPerson.Egress.t_pre = distribution.GetValue(TTAMdata.TTAM_rnd.Next(0, Options.Analysis.Iterations))
                     Next

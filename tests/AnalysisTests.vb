@@ -62,6 +62,25 @@ Public Class AnalysisTests
         Assert.Equal(3, TTAMAnalysis.Outside.Population.Count)
     End Sub
 
+    ''' <summary>
+    ''' A zone names the options' distributions of pre-movement time and walking speed, in any case.
+    ''' </summary>
+    <Fact>
+    Public Sub ZoneDistributions_AreFoundByName()
+        Dim Options As New TTAMdataCls_00.cls_Options
+        Options.Analysis.AnalysisTime = 60
+        Dim Pre As New QUALARA.cls_Data.cls_Distribution_ With {.Name = "Pre", .Type = QUALARA.cls_Data.cls_Distribution_.DistributionType.Uniform}
+        Pre.Uniform.Min = 20 : Pre.Uniform.Max = 30
+        Dim Speed As New QUALARA.cls_Data.cls_Distribution_ With {.Name = "Slow", .Type = QUALARA.cls_Data.cls_Distribution_.DistributionType.Uniform}
+        Speed.Uniform.Min = 0.5 : Speed.Uniform.Max = 0.6
+        Options.Egress.Distributions.AddRange({Pre, Speed})
+        Call New TTAMAnalysis().Run("AREA A1 0,0 10,0 10,10 0,10" & vbLf & "EXIT D1 ExitType=Door Width=1" & vbLf &
+                     "ZONE Z1 Type=Floor MyArea_Ref=A1 Height=3 InitialPopulation=5 t_preDist=Pre WalkingSpeedDist=slow EXIT=D1,OUTSIDE,5,East", Options)
+        Assert.All(TTAMAnalysis.People, Sub(P) Assert.InRange(P.Egress.WalkingSpeed, 0.5, 0.6))
+        Assert.Equal(0, TTAMAnalysis.Outside.DeltaP(39))
+        Assert.Equal(5, TTAMAnalysis.Outside.Population.Count)
+    End Sub
+
     <Theory>
     <InlineData("ZONE Z1 Type=Floor Colour=Red", "Line 2: no field Colour")>
     <InlineData("EXIT D1 Width=wide", "Line 2: ")>
