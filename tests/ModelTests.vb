@@ -20,27 +20,11 @@ Public Class ModelTests
     ''' </summary>
     Private Function Room(ByVal People As Integer, Optional ByVal Fire As HRRS = Nothing) As Zones
         TTAMAnalysis.People.Clear() : TTAMAnalysis.PopulationCount = 0
-        TTAMAnalysis.Outside = New Zones(Opts, False, False) With {.Name = "OUTSIDE", .isOutside = True}
-        Dim R As New Zones(Opts, False, False) With {.Name = "ROOM", .Type = Zones.ZoneType.Floor, .Height = 3, .MyArea_Ref = "ROOM", .InitialPopulation = People}
-        R.ExitTo_.Add(New Exits.ExitData With {.ExitName = "DOOR", .ZoneName = "OUTSIDE", .Direction = Exits.OutsideDirection.East, .Offset = 4.5})
-        Dim Plan As New Areas With {.Name = "ROOM"}
-        Plan.Coordinates = New List(Of Areas.Coordinate) From {New Areas.Coordinate(0, 0), New Areas.Coordinate(0, 10), New Areas.Coordinate(10, 10), New Areas.Coordinate(10, 0)}
-        Dim Door As New Exits(Opts, Nothing, Data) With {.Name = "DOOR"}
-        Door.SetExits(Exits.Type.Door, 1, False)
-        Dim AllAreas() As Areas = {Plan}
-        Dim AllZones() As Zones = {R, TTAMAnalysis.Outside}
-        R.z_InitializeArea(AllAreas)
-        R.z_InitiliseZoneMesh(AllAreas, AllZones)
-        R.z_InitializeExits({Door}, AllZones, AllAreas, False, Data)
-        R.z_InitializeCells(False, Data)
-        For Each E In R.MyExits
-            E.SetExitWayPoints(R, Data)
-            E.SetNearestCellsToExit(R)
-            E.Waypoint.AllCellsInMainLoop.AddRange(E.Waypoint.AllCells)
-        Next
+        Dim R As Zones = WaypointTests.Floor(Opts, Data, 4.5, False, 0, 0, 0, 10, 10, 10, 10, 0)
+        R.InitialPopulation = People
         If Fire IsNot Nothing Then R.myHRR_RefData.FireName = Fire.Name : R.myHRR_RefData.Automatic = True
         R.z_InitializeHRR(If(Fire Is Nothing, New HRRS() {}, {Fire}), Data)
-        R.z_InitializeVents(New Vents() {}, AllZones, Data)
+        R.z_InitializeVents(New Vents() {}, {R, TTAMAnalysis.Outside}, Data)
         Assert.Equal("", R.z_InitializePopulation(Data))
         Return R
     End Function

@@ -13,8 +13,8 @@ Public Class WaypointTests
     ''' up from its south-east corner, and a wall inside from (6, 2) to (6, 9.5) if asked, set up as
     ''' the analysis does: area, mesh, exits, cells, then each exit's grid.
     ''' </summary>
-    Private Function Floor(ByVal Offset As Single, ByVal Wall As Boolean, ByVal ParamArray XY() As Single) As Zones
-        Dim Outside As New Zones(Opts, False, False) With {.Name = "OUTSIDE", .isOutside = True}
+    Friend Shared Function Floor(ByVal Opts As cls_Options, ByVal Data As TTAMAnalysis, ByVal Offset As Single, ByVal Wall As Boolean, ByVal ParamArray XY() As Single) As Zones
+        TTAMAnalysis.Outside = New Zones(Opts, False, False) With {.Name = "OUTSIDE", .isOutside = True}
         Dim R As New Zones(Opts, False, False) With {.Name = "ROOM", .Type = Zones.ZoneType.Floor, .Height = 3, .MyArea_Ref = "ROOM"}
         R.ExitTo_.Add(New Exits.ExitData With {.ExitName = "DOOR", .ZoneName = "OUTSIDE", .Direction = Exits.OutsideDirection.East, .Offset = Offset})
         Dim Plan As New Areas With {.Name = "ROOM"}
@@ -25,7 +25,7 @@ Public Class WaypointTests
         Dim Door As New Exits(Opts, Nothing, Data) With {.Name = "DOOR"}
         Door.SetExits(Exits.Type.Door, 1, False)
         Dim AllAreas() As Areas = {Plan}
-        Dim AllZones() As Zones = {R, Outside}
+        Dim AllZones() As Zones = {R, TTAMAnalysis.Outside}
         R.z_InitializeArea(AllAreas)
         R.z_InitiliseZoneMesh(AllAreas, AllZones)
         R.z_InitializeExits({Door}, AllZones, AllAreas, False, Data)
@@ -54,7 +54,7 @@ Public Class WaypointTests
     <InlineData("wall")>
     Public Sub EveryCellLeadsToTheDoor(ByVal Shape As String)
         Dim R As Zones
-        If Shape = "L" Then R = Floor(1.5, False, 0, 0, 0, 10, 4, 10, 4, 4, 10, 4, 10, 0) Else R = Floor(4.5, Shape = "wall", 0, 0, 0, 10, 10, 10, 10, 0)
+        If Shape = "L" Then R = Floor(Opts, Data, 1.5, False, 0, 0, 0, 10, 4, 10, 4, 4, 10, 4, 10, 0) Else R = Floor(Opts, Data, 4.5, Shape = "wall", 0, 0, 0, 10, 10, 10, 10, 0)
         Dim Door As Exits = R.MyExits(0)
         Dim DoorX As Single = Door.Position.x + Math.Sin(Door.Orintation) * Door.Width / 2
         Dim DoorY As Single = Door.Position.y + Math.Cos(Door.Orintation) * Door.Width / 2
@@ -175,7 +175,7 @@ Public Class WaypointTests
     <InlineData(0, -1, 180)>
     <InlineData(-1, 0, -90)>
     Public Sub BearingIsClockwiseFromNorth(ByVal dX As Integer, ByVal dY As Integer, ByVal Degrees As Single)
-        Dim R As Zones = Floor(4.5, False, 0, 0, 0, 10, 10, 10, 10, 0)
+        Dim R As Zones = Floor(Opts, Data, 4.5, False, 0, 0, 0, 10, 10, 10, 10, 0)
         Dim Grid = R.MyExits(0).Waypoint.Cells
         For Each Bearing As Single In {R.Cells(5, 5).chkAngle(R.Cells(5 + dX, 5 + dY)), Grid(5, 5).chkAngle(Grid(5 + dX, 5 + dY))}
             Assert.Equal(Degrees, If(Degrees = 180, Math.Abs(Bearing), Bearing), 3)
