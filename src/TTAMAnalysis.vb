@@ -141,7 +141,8 @@
 
     ''' <summary>
     ''' Builds the lists of the analysis from the text of a case, one object a line:
-    ''' AREA name x,y x,y ...; WALL area x,y x,y ...; FIRE, EXIT, VENT or ZONE name Field=value ...
+    ''' AREA name x,y x,y ... Field=value ...; WALL area x,y x,y ...; FIRE, EXIT, VENT or ZONE name
+    ''' Field=value ...
     ''' A Field is a public field, a dotted name reaching into a part (Position.Z=3). A zone takes
     ''' repeated EXIT=exit,zone,offset,direction[,wall area,x,y], VENT=vent,zone,offset,direction
     ''' and BLOCKAGE=area. A line that names no such field, or a value that does not convert,
@@ -160,10 +161,10 @@
                 Dim Item As Object
                 Select Case UCase(Words(0))
                     Case "AREA"
-                        Dim anArea As New Areas With {.Name = Words(1)}
-                        anArea.Coordinates.AddRange(ReadPoints(Words))
-                        Areas_.Add(anArea)
-                        Continue For
+                        ' Its x,y words are its outline; its Field=value words are set below.
+                        Dim anArea As New Areas
+                        anArea.Coordinates.AddRange(ReadPoints(Words.Where(Function(W) Not W.Contains("=")).ToArray))
+                        Item = anArea : Areas_.Add(anArea)
                     Case "WALL"
                         Dim anArea As Areas = Areas_.Find(Function(A) UCase(A.Name) = UCase(Words(1)))
                         If anArea Is Nothing Then Throw New FormatException("no area " & Words(1))
@@ -181,6 +182,7 @@
                 Item.Name = Words(1)
                 For Each Word In Words.Skip(2)
                     Dim Pair() As String = Word.Split(New Char() {"="c}, 2)
+                    If Pair.Length < 2 AndAlso TypeOf Item Is Areas Then Continue For
                     If Pair.Length < 2 Then Throw New FormatException(Word & " is not Field=value")
                     If TypeOf Item Is Zones AndAlso ReadZoneList(Item, UCase(Pair(0)), Pair(1).Split(","c)) Then Continue For
                     SetField(Item, Pair(0), Pair(1))

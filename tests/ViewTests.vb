@@ -72,6 +72,32 @@ Public Class ViewTests
     End Sub
 
     ''' <summary>
+    ''' An AREA line names its plan image; with "Plan images" ticked the view draws its quad.
+    ''' </summary>
+    <Fact>
+    Public Sub PlanImage_NamedByTheArea_IsDrawnWhenTicked()
+        Dim Plan As String = IO.Path.Combine(IO.Path.GetTempPath, "ttam-plan.png")
+        Using Image As New Drawing.Bitmap(200, 100)
+            Image.Save(Plan, Drawing.Imaging.ImageFormat.Png)
+        End Using
+        Try
+            Opts.Analysis.AnalysisTime = 20
+            Call New TTAMAnalysis().Run("AREA Office 0,0 20,0 20,10 0,10 PicturePath=" & Plan & " Scale=0.1" & vbLf & "EXIT D1 ExitType=Door Width=1.2" & vbLf &
+                "ZONE Floor1 Type=Floor MyArea_Ref=Office Height=3 InitialPopulation=10 EXIT=D1,OUTSIDE,4,East", Opts)
+            Assert.Equal(0.1F, TTAMdata_Result.AllAreas.Single.Scale)
+            Using Main = ShowMain()
+                Main.ShowResult()
+                Dim Device = Main.DirectX_.Device
+                Dim Unticked As Integer = Device.DrawPrimitivesCount
+                Main.chk_RenderImage.Checked = True
+                Assert.Equal(Unticked + 1, Device.DrawPrimitivesCount)
+            End Using
+        Finally
+            IO.File.Delete(Plan)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Plus zooms in and Delete out; with Shift held they swap.
     ''' </summary>
     <Theory>
