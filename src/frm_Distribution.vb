@@ -40,9 +40,16 @@ Public Class frm_Distribution
     ''' Fills the grid with the chosen type's parameters as the distribution holds them.
     ''' </summary>
     Private Sub cmb_Type_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmb_Type.SelectedIndexChanged
+        dgv_Parameters.DataSource = Nothing
+        dgv_Parameters.Columns.Clear()
         dgv_Parameters.AllowUserToAddRows = cmb_Type.SelectedIndex = cls_Data.cls_Distribution_.DistributionType.Discrete
         If dgv_Parameters.AllowUserToAddRows Then
-            dgv_Parameters.DataSource = Distribution.Discrete.ADataTable.Copy
+            ' Unbound: under Mono a grid bound to a table loses the rows a user adds.
+            dgv_Parameters.Columns.Add("Value", "Value")
+            dgv_Parameters.Columns.Add("Hits", "Hits")
+            For Each Row As DataRow In Distribution.Discrete.ADataTable.Rows
+                dgv_Parameters.Rows.Add(Row.ItemArray)
+            Next
             Exit Sub
         End If
         Dim Table As New DataTable
@@ -65,7 +72,13 @@ Public Class frm_Distribution
         Distribution.Name = txt_Name.Text
         Distribution.Type = cmb_Type.SelectedIndex
         If Distribution.Type = cls_Data.cls_Distribution_.DistributionType.Discrete Then
-            Distribution.Discrete.ADataTable = Table.Copy
+            ' The rows that hold a value, converted to the table's Doubles; an empty cell is DBNull.
+            Table = Distribution.Discrete.ADataTable.Clone
+            For Each Row As DataGridViewRow In dgv_Parameters.Rows
+                Dim Cells() As Object = Row.Cells.Cast(Of DataGridViewCell).Select(Function(c) If(Convert.ToString(c.Value) = "", DBNull.Value, c.Value)).ToArray
+                If Cells.Any(Function(v) v IsNot DBNull.Value) Then Table.Rows.Add(Cells)
+            Next
+            Distribution.Discrete.ADataTable = Table
             Exit Sub
         End If
         Dim Field As System.Reflection.FieldInfo = GetType(cls_Data.cls_Distribution_).GetField(cmb_Type.Text)

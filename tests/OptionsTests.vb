@@ -184,6 +184,45 @@ Public Class OptionsTests
         End With
     End Sub
 
+    ''' <summary>
+    ''' A discrete table typed into the grid, row by row as a user adds them, gives the values
+    ''' that the analysis hands people as heights, and shows again when the dialog is reopened.
+    ''' </summary>
+    <Fact>
+    Public Sub Distribution_DiscreteRowsTyped_GiveTheirValues_AndShowAgain()
+        Dim Options As New cls_Options
+        Dim Summary As String = Nothing, Shown As New List(Of String)
+        Using Dlg As New frm_Options(New Form, Options)
+            Dlg.Show()
+            WhenShown(Function(f) TypeOf f Is frm_Distribution, Sub(f)
+                                                                     Dim g As frm_Distribution = f
+                                                                     g.cmb_Type.SelectedIndex = Dist.DistributionType.Discrete
+                                                                     g.dgv_Parameters.Rows.Add("1.6", "3")
+                                                                     g.dgv_Parameters.Rows.Add("1.9", "1")
+                                                                     g.cmd_Calculate.PerformClick()
+                                                                     Summary = g.lab_Summary.Text
+                                                                     g.cmd_OK.PerformClick()
+                                                                 End Sub)
+            Press(Dlg, Dlg.cmd_PersonHeightDist)
+            WhenShown(Function(f) TypeOf f Is frm_Distribution, Sub(f)
+                                                                     Dim g As frm_Distribution = f
+                                                                     For Each Row As DataGridViewRow In g.dgv_Parameters.Rows
+                                                                         If Not Row.IsNewRow Then Shown.Add(Row.Cells(0).Value & " " & Row.Cells(1).Value)
+                                                                     Next
+                                                                     g.cmd_Cancel.PerformClick()
+                                                                 End Sub)
+            Press(Dlg, Dlg.cmd_PersonHeightDist)
+        End Using
+        Assert.EndsWith(", 1.6 to 1.9", Summary)
+        Assert.InRange(Options.Egress.P_height.It.Average, 1.65, 1.7)
+        Assert.Equal({"1.6 3", "1.9 1"}, Shown)
+        Options.Analysis.AnalysisTime = 10
+        Call New TTAMAnalysis().Run(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../examples/Office.txt")), Options)
+        Assert.Equal(40, TTAMAnalysis.People.Count)
+        Assert.All(TTAMAnalysis.People, Sub(P) Assert.Contains(P.General.Height, {1.6F, 1.9F}))
+        Assert.Contains(TTAMAnalysis.People, Function(P) P.General.Height = 1.9F)
+    End Sub
+
     <Fact>
     Public Sub Distributions_AddThroughTheEditor_AndRemove()
         Dim Options As New cls_Options
