@@ -6,9 +6,9 @@
 <Collection("Model")>
 Public Class AnalysisTests
 
-    Friend Shared Function RunExample() As TTAMAnalysis
+    Friend Shared Function RunExample(Optional ByVal Options As TTAMdataCls_00.cls_Options = Nothing) As TTAMAnalysis
         Dim Analysis As New TTAMAnalysis
-        Dim Options As New TTAMdataCls_00.cls_Options
+        If Options Is Nothing Then Options = New TTAMdataCls_00.cls_Options
         Options.Analysis.AnalysisTime = 240
         Analysis.Run(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../examples/Office.txt")), Options)
         Return Analysis

@@ -216,8 +216,7 @@ Public Class OptionsTests
         Assert.EndsWith(", 1.6 to 1.9", Summary)
         Assert.InRange(Options.Egress.P_height.It.Average, 1.65, 1.7)
         Assert.Equal({"1.6 3", "1.9 1"}, Shown)
-        Options.Analysis.AnalysisTime = 10
-        Call New TTAMAnalysis().Run(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../examples/Office.txt")), Options)
+        AnalysisTests.RunExample(Options)
         Assert.Equal(40, TTAMAnalysis.People.Count)
         Assert.All(TTAMAnalysis.People, Sub(P) Assert.Contains(P.General.Height, {1.6F, 1.9F}))
         Assert.Contains(TTAMAnalysis.People, Function(P) P.General.Height = 1.9F)
