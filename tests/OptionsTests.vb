@@ -185,7 +185,7 @@ Public Class OptionsTests
     End Sub
 
     ''' <summary>
-    ''' A discrete table typed into the grid, row by row as a user adds them, gives the values
+    ''' A discrete table added to the grid as text, as typed cells hold it, gives the values
     ''' that the analysis hands people as heights, and shows again when the dialog is reopened.
     ''' </summary>
     <Fact>
