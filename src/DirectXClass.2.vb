@@ -51,8 +51,9 @@ Partial Public Class DirectXClass
             LastMouseX = e.X
         End If
 
-        ' Redraws on every mouse move, including moves with no button pressed.
-        Render(cmb_Zone.SelectedItem)
+        ' Redraws on every mouse move, including moves with no button pressed. BuildingQRA always
+        ' renders every zone.
+        Render(If(ProgramType = ProgramType_.BuildingQRA, "(all zones)", cmb_Zone.SelectedItem))
 
     End Sub
     Private Sub QRA_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)

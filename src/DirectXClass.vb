@@ -163,6 +163,10 @@ Partial Public Class DirectXClass
             ' white ambient.
             new_device.RenderState.Ambient = Color.White
 
+            ' Each reset makes the meshes anew, so those of the last one are released first.
+            For Each OldMesh As Mesh In {PersonMesh, BoxPersonMesh, ZoneEndMesh, VentMesh, VentFlow, VentNPPMesh, HRRMesh, StairMesh, LiftMesh, RampMesh, ExitMesh, Axis, ExitWayPoint}
+                If OldMesh IsNot Nothing Then OldMesh.Dispose()
+            Next
             ' The person mesh is loaded only outside TSAM. DrawPeopleInZone exits in TSAM.
             If My.Application.Type <> AppType.TSAM Then
                 Me.PersonMesh = Mesh.FromFile("Person.x", MeshFlags.SystemMemory, new_device, _
@@ -209,7 +213,7 @@ Partial Public Class DirectXClass
                 Me.Materials_(i).Diffuse = Me.Colors_(i)
             Next
 
-            If meshTextures Is Nothing Then
+            If meshTextures Is Nothing And MeshMaterials IsNot Nothing Then
                 ' Store the material for the mesh
                 ReDim Me.PersonMaterials(MeshMaterials.Length) ' Extra for non textured pictures
                 For i = 0 To MeshMaterials.Length - 1
@@ -239,7 +243,7 @@ Partial Public Class DirectXClass
                 Exit Sub
             End If
 
-            materialBuffer.Dispose()
+            If materialBuffer IsNot Nothing Then materialBuffer.Dispose()
             materialBuffer = Nothing
         Catch ex As Exception
         End Try

@@ -783,7 +783,7 @@ ByVal end2 As VerticeData) As VerticeData
         End Select
         ' This is logged before the remainder and the population cap are applied, so it can exceed
         ' what actually moves.
-        Me.t(t).Flowrate = Flowrate / Width / Options.Analysis.TimeStepSmk 'i.e. persons/second
+        Me.t(t).Flowrate = Flowrate / Width / (Options.Analysis.TimeStepSmk * Options.Analysis.TimeStepEgressInteger) 'i.e. persons/second
         ' The fractional people carried from earlier steps are added here. Example: a flow of 2.4
         ' moves 2 and carries 0.4. The next flow of 2.4 becomes 2.8, which moves 2 and carries
         ' 0.8.
@@ -1147,10 +1147,11 @@ ByVal end2 As VerticeData) As VerticeData
             aCell.rndValue = TTAMdata.TTAM_rnd.NextDouble
         Next
         ' With no seed, the cell nearest ExitLocation is used, whatever ExitLocation holds at this
-        ' point.
+        ' point. Without a Parent it would not expand, so it is made its own.
         If ExpandFromList.Count = 0 Then
             Waypoint.AllCells.Sort(AddressOf SortCellsNearest)
             ExpandFromList.Add(Waypoint.AllCells.Item(0))
+            If ExpandFromList(0).Parent Is Nothing Then ExpandFromList(0).Parent = ExpandFromList(0)
         End If
         ' The seeds are given random values and sorted in descending order, so the seeding order
         ' changes from run to run.
@@ -1204,7 +1205,9 @@ ByVal end2 As VerticeData) As VerticeData
                     Dim y2 As Single = Single.MinValue
                     ' Probes lie on a circle of random radius Gap between 3 and 6, spaced 0.8
                     ' units of arc apart. Example: Gap 4 gives a step of 0.2 rad. Two full turns
-                    ' let an arc that straddles angle 0 be found whole.
+                    ' let an arc that straddles angle 0 be found whole. Each cell's sweep starts
+                    ' as if after a found cell, so an arc starts only after one of its own misses.
+                    Neighbour_Old = ParentCell
                     For ang As Single = 0 To Math.PI * 4 Step Math.PI * 2 / (Gap * 2 * Math.PI) * 0.8
                         Dim Neighbour As ExitCell = CellTowardsExit(ParentCell, ang, Gap)
                         ' The arc starts where a probe first finds a cell after a miss, and ends
@@ -1302,7 +1305,7 @@ ByVal end2 As VerticeData) As VerticeData
             If NewCell.myZoneCell.Density > aCell.myZoneCell.Density Then Return Nothing
             If NewCell.myZoneCell.Density > Options.Egress.MaxDensity * 0.75 Then Return Nothing
         End If
-        If Exits.DirectWayPoint.CanSeeExit(Me, Me.ExitFrom, NewCell.X, NewCell.Y, aCell.X, aCell.Y) = False Then Return Nothing
+        If Exits.DirectWayPoint.CanSeeExit(Me, Me.ExitFrom, NewCell.X + ExitFrom.Position.X, NewCell.Y + ExitFrom.Position.Y, aCell.X + ExitFrom.Position.X, aCell.Y + ExitFrom.Position.Y) = False Then Return Nothing
         Return NewCell
     End Function
 
@@ -1823,9 +1826,8 @@ ByVal end2 As VerticeData) As VerticeData
                 House(0) += Math.Sin(Dir_Test) * LocalDensityFactor : House(1) += Math.Cos(Dir_Test) * LocalDensityFactor
                 Dir_Test = Math.Atan2(House(0), House(1))
                 If aExitCell.myZoneCell.Density > Me.Options.Egress.MaxDensity * 1 / 2 Then 'Mimimise movement into high density areas- move away from danger
-                    Dim MinDensity As Single
+                    Dim MinDensity As Single = Me.Options.Egress.MaxDensity * 1 / 4
                     For Each Cell_Neighbour As ExitCell In aExitCell.NeighbouringCells
-                        MinDensity = Me.Options.Egress.MaxDensity * 1 / 4
                         If Cell_Neighbour.myZoneCell.Density < MinDensity Then
                             MinDensity = Cell_Neighbour.myZoneCell.Density
                             Dim aCell_Ang As Single = aExitCell.chkAngle(Cell_Neighbour) * (Math.PI / 180)

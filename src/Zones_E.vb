@@ -691,7 +691,7 @@ Partial Public Class Zones
 
         Dim dirchk As Boolean
         Dim theta As Single = Angle * PI / 180
-        Dim i As Integer
+        Dim i As Single
         Dim sdeg As Integer
         Dim newdir As Single
 
@@ -1135,7 +1135,7 @@ GoToHere:
                 If P.Egress.ExitTowards.Vertical = True Then
                     P.Egress.TD = (Abs(P.Egress.ExitTowards.Position.x - P.Egress.Position.X) ^ 2 + Abs(P.Egress.ExitTowards.Position.y + (P.Egress.ExitTowards.Width * P.Egress.ExitPosition) - P.Egress.Position.Y) ^ 2) ^ 0.5
                 Else
-                    P.Egress.TD = (Abs(P.Egress.ExitTowards.Position.x - (P.Egress.ExitTowards.Width * P.Egress.ExitPosition) - P.Egress.Position.X) ^ 2 + Abs(P.Egress.ExitTowards.Position.y - P.Egress.Position.Y) ^ 2) ^ 0.5
+                    P.Egress.TD = (Abs(P.Egress.ExitTowards.Position.x + (P.Egress.ExitTowards.Width * P.Egress.ExitPosition) - P.Egress.Position.X) ^ 2 + Abs(P.Egress.ExitTowards.Position.y - P.Egress.Position.Y) ^ 2) ^ 0.5
                 End If
                 If P.Egress.CurrentExitCell Is Nothing = False Then
                     If P.Egress.CurrentExitCell.DirectionSet = False Then
@@ -1174,7 +1174,7 @@ GoToHere:
                             TD = Me.Distance(anExit.Position.x, P.t(t).Position.X, anExit.Position.y + (anExit.Width * P.Egress.ExitPosition), P.t(t).Position.Y, anExit.ExitTo.Position.Z, P.t(t).Position.Z)
 
                         Else
-                            TD = Me.Distance(anExit.Position.x + (anExit.Width * P.Egress.ExitPosition), P.t(t).Position.X, anExit.Position.y + (anExit.Width * P.Egress.ExitPosition), P.t(t).Position.Y, anExit.ExitTo.Position.Z, P.t(t).Position.Z)
+                            TD = Me.Distance(anExit.Position.x + (anExit.Width * P.Egress.ExitPosition), P.t(t).Position.X, anExit.Position.y, P.t(t).Position.Y, anExit.ExitTo.Position.Z, P.t(t).Position.Z)
                         End If
                         anPossibleExit.ExitRef = anExit
                         anPossibleExit.TD = TD
@@ -1554,7 +1554,6 @@ GoToHere:
 
                 If t * TimeStep >= Me.Population(i).Egress.t_pre And Me.Population(i).Tenability.Incapacitated = False And Me.Population(i).Egress.Moved = False Then
                     NearestPerson = i
-                    NumPeopleCount = NumPeopleCount + 1
                     Exit For
                 End If
             Next
@@ -1577,6 +1576,7 @@ GoToHere:
 
                 RemovedPerson = Me.Population(NearestPerson)
                 Me.Population.RemoveAt(NearestPerson)
+                NumPeopleCount = NumPeopleCount + 1
                 ' Population, NumPeople and Density are updated together. EmptyTime records when
                 ' the last person leaves.
                 Me.NumPeople = Me.NumPeople - 1
@@ -2105,7 +2105,7 @@ AllPlaced:
         Dim mi_vent As Single
         Dim TotalSmkVentAvailible As Single
         Dim LayerDepthVenting As Single
-        Dim TotalLayerDepthVenting As Integer
+        Dim TotalLayerDepthVenting As Single
         Dim NumOfExhaustPoints As Integer
         Dim NumberOfExhaustPoints As Integer
         Dim MaxMFExhaust As Double
@@ -2134,7 +2134,7 @@ AllPlaced:
                         Dim g As Single = 9.81
                         LayerDepthVenting = TotalLayerDepthVenting / NumOfExhaustPoints
 
-                        If (a * ((g * (LayerDepthVenting - Me.smk_t.m) ^ 5 * Me.smk_t.K - (273 + Options.Smoke.T_amb)) * (273 + Options.Smoke.T_amb))) >= 0 Then
+                        If (a * (g * (LayerDepthVenting - Me.smk_t.m) ^ 5 * (Me.smk_t.K - (273 + Options.Smoke.T_amb)) * (273 + Options.Smoke.T_amb))) >= 0 Then
                             MaxMFExhaust = (a * (g * (LayerDepthVenting - Me.smk_t.m) ^ 5 * (Me.smk_t.K - (273 + Options.Smoke.T_amb)) * (273 + Options.Smoke.T_amb)) ^ 0.5) / (273 + Options.Smoke.T_amb)
                             If MaxMFExhaust > 0 Then
 
@@ -2211,7 +2211,7 @@ EnoguhNoVenting2:
                     Me.s_AddMassEnergyParticulateCO(t, aVent, .MassOverFlow * (aVent.MassVented / NewMsSmk), 0)
                 Next
 
-            ElseIf .MassOverFlow > 0 And .Type = ZoneType.Stair Then
+            ElseIf .MassOverFlow > 0 And .Type = ZoneType.Stair AndAlso Me.ZoneBelow IsNot Nothing Then
                 'Add to below zone
                 Me.s_AddMassEnergyParticulateCOToZone(t, Me.ZoneBelow, Me.MassOverFlow)
 

@@ -531,7 +531,7 @@ Imports TTAMdataCls_00
                         NErestPoint = (((aCoordinateBlock.X - aCoordinateArea.X) ^ 2 + (aCoordinateBlock.Y - aCoordinateArea.Y) ^ 2) ^ 0.5)
                         If NErestPoint < CurrentNearestLength Then
                             BlockstoStartAt = aBlock
-                            GoTo FirstBlockFound
+                            CurrentNearestLength = NErestPoint
                         End If
                     Next
                 Next
@@ -898,14 +898,14 @@ DontNeedtoDoLoop:
 
                     w = Int(aWall(x).X)
                     z = Int(aWall(x).Y)
-                    c1 = Me.Cells(w, z)
+                    c1 = If(w >= 0 And z >= 0 And w <= UBound(Me.Cells, 1) And z <= UBound(Me.Cells, 2), Me.Cells(w, z), Nothing)
                     If c1 Is Nothing Then
                         c1 = getClosetCell(w, z)
                     End If
 
                     w = Int(aWall(j).X)
                     z = Int(aWall(j).Y)
-                    c2 = Me.Cells(w, z)
+                    c2 = If(w >= 0 And z >= 0 And w <= UBound(Me.Cells, 1) And z <= UBound(Me.Cells, 2), Me.Cells(w, z), Nothing)
                     If c2 Is Nothing Then
                         c2 = getClosetCell(w, z)
                     End If
@@ -1311,7 +1311,7 @@ DontNeedtoDoLoop:
                                     aVent.Nat.IsLimited = AnotherVent.Nat.IsLimited
 
 
-                                    If aVent.Nat.m_Soffit < 0 Then AnotherVent.Nat.m_Soffit = 0
+                                    If aVent.Nat.m_Soffit < 0 Then aVent.Nat.m_Soffit = 0
                                     aVent.Nat.m2_Inlet = AnotherVent.Nat.m2_Inlet
                                     aVent.Nat.m2_vent = AnotherVent.Nat.m2_vent
 

@@ -121,7 +121,7 @@ Partial Public Class frm_Options
                 .BackColor = lab_Colour.BackColor.ToArgb
                 ' The main input font is rebuilt only when the size changed and the text is
                 ' numeric; otherwise TextSize keeps its previous value.
-                If .TextSize <> txt_TextSize.Text And IsNumeric(txt_TextSize.Text) Then
+                If IsNumeric(txt_TextSize.Text) AndAlso .TextSize <> txt_TextSize.Text Then
                     .TextSize = txt_TextSize.Text
                     MainForm.txt_Input.Font = New Font(FontFamily.GenericSansSerif, .TextSize)
                 End If

@@ -20,7 +20,7 @@ Public Class ModelTests
     ''' </summary>
     Private Function Room(ByVal People As Integer, Optional ByVal Fire As HRRS = Nothing) As Zones
         TTAMAnalysis.People.Clear() : TTAMAnalysis.PopulationCount = 0
-        Dim R As Zones = WaypointTests.Floor(Opts, Data, 4.5, False, 0, 0, 0, 10, 10, 10, 10, 0)
+        Dim R As Zones = WaypointTests.Floor(Opts, Data, 4.5, Nothing, 0, 0, 0, 0, 10, 10, 10, 10, 0)
         R.InitialPopulation = People
         If Fire IsNot Nothing Then R.myHRR_RefData.FireName = Fire.Name : R.myHRR_RefData.Automatic = True
         R.z_InitializeHRR(If(Fire Is Nothing, New HRRS() {}, {Fire}), Data)

@@ -9,19 +9,21 @@ Public Class WaypointTests
     Private Data As New TTAMAnalysis With {.TTAM_rnd = New Random(1)}
 
     ''' <summary>
-    ''' A floor of the given outline (x, y pairs) with a 1 m door to OUTSIDE in its east wall, Offset
-    ''' up from its south-east corner, and a wall inside from (6, 2) to (6, 9.5) if asked, set up as
-    ''' the analysis does: area, mesh, exits, cells, then each exit's grid.
+    ''' A floor standing at (X, 0), of the given outline (x, y pairs) with a 1 m door to OUTSIDE in its
+    ''' east wall, Offset up from its south-east corner, and a wall inside through the points Wall
+    ''' (x, y pairs) if any, set up as the analysis does: area, mesh, exits, cells, then each exit's
+    ''' grid.
     ''' </summary>
-    Friend Shared Function Floor(ByVal Opts As cls_Options, ByVal Data As TTAMAnalysis, ByVal Offset As Single, ByVal Wall As Boolean, ByVal ParamArray XY() As Single) As Zones
+    Friend Shared Function Floor(ByVal Opts As cls_Options, ByVal Data As TTAMAnalysis, ByVal Offset As Single, ByVal Wall() As Single, ByVal X As Single, ByVal ParamArray XY() As Single) As Zones
         TTAMAnalysis.Outside = New Zones(Opts, False, False) With {.Name = "OUTSIDE", .isOutside = True}
         Dim R As New Zones(Opts, False, False) With {.Name = "ROOM", .Type = Zones.ZoneType.Floor, .Height = 3, .MyArea_Ref = "ROOM"}
+        R.Position.X = X
         R.ExitTo_.Add(New Exits.ExitData With {.ExitName = "DOOR", .ZoneName = "OUTSIDE", .Direction = Exits.OutsideDirection.East, .Offset = Offset})
         Dim Plan As New Areas With {.Name = "ROOM"}
         For i = 0 To XY.Length - 1 Step 2
             Plan.Coordinates.Add(New Areas.Coordinate(XY(i), XY(i + 1)))
         Next
-        If Wall Then Plan.WallCoordinates = {New List(Of Areas.Coordinate) From {New Areas.Coordinate(6, 2), New Areas.Coordinate(6, 9.5)}}
+        If Wall IsNot Nothing Then Plan.WallCoordinates = {Enumerable.Range(0, Wall.Length / 2).Select(Function(i) New Areas.Coordinate(Wall(2 * i), Wall(2 * i + 1))).ToList}
         Dim Door As New Exits(Opts, Nothing, Data) With {.Name = "DOOR"}
         Door.SetExits(Exits.Type.Door, 1, False)
         Dim AllAreas() As Areas = {Plan}
@@ -54,7 +56,7 @@ Public Class WaypointTests
     <InlineData("wall")>
     Public Sub EveryCellLeadsToTheDoor(ByVal Shape As String)
         Dim R As Zones
-        If Shape = "L" Then R = Floor(Opts, Data, 1.5, False, 0, 0, 0, 10, 4, 10, 4, 4, 10, 4, 10, 0) Else R = Floor(Opts, Data, 4.5, Shape = "wall", 0, 0, 0, 10, 10, 10, 10, 0)
+        If Shape = "L" Then R = Floor(Opts, Data, 1.5, Nothing, 0, 0, 0, 0, 10, 4, 10, 4, 4, 10, 4, 10, 0) Else R = Floor(Opts, Data, 4.5, If(Shape = "wall", {6, 2, 6, 9.5F}, Nothing), 0, 0, 0, 0, 10, 10, 10, 10, 0)
         Dim Door As Exits = R.MyExits(0)
         Dim DoorX As Single = Door.Position.x + Math.Sin(Door.Orintation) * Door.Width / 2
         Dim DoorY As Single = Door.Position.y + Math.Cos(Door.Orintation) * Door.Width / 2
@@ -175,11 +177,46 @@ Public Class WaypointTests
     <InlineData(0, -1, 180)>
     <InlineData(-1, 0, -90)>
     Public Sub BearingIsClockwiseFromNorth(ByVal dX As Integer, ByVal dY As Integer, ByVal Degrees As Single)
-        Dim R As Zones = Floor(Opts, Data, 4.5, False, 0, 0, 0, 10, 10, 10, 10, 0)
+        Dim R As Zones = Floor(Opts, Data, 4.5, Nothing, 0, 0, 0, 0, 10, 10, 10, 10, 0)
         Dim Grid = R.MyExits(0).Waypoint.Cells
         For Each Bearing As Single In {R.Cells(5, 5).chkAngle(R.Cells(5 + dX, 5 + dY)), Grid(5, 5).chkAngle(Grid(5 + dX, 5 + dY))}
             Assert.Equal(Degrees, If(Degrees = 180, Math.Abs(Bearing), Bearing), 3)
             Assert.Same(Grid(5 + dX, 5 + dY), R.MyExits(0).CellTowards(Grid(5, 5), Bearing * Math.PI / 180))
         Next
+    End Sub
+
+    ''' <summary>
+    ''' On a floor standing 20 m east, a probe from a cell west of the wall to one east of it is
+    ''' stopped by the wall, while the same probe south of the wall's end finds its cell.
+    ''' </summary>
+    <Fact>
+    Public Sub AProbeDoesNotSeeThroughTheWall_WhereverTheFloorStands()
+        Dim R As Zones = Floor(Opts, Data, 4.5, {6, 2, 6, 9.5F}, 20, 0, 0, 0, 10, 10, 10, 10, 0)
+        Dim Door As Exits = R.MyExits(0)
+        Dim Grid = Door.Waypoint.Cells
+        Assert.Same(Grid(8, 1), Door.CellTowardsExit(Grid(4, 1), Math.PI / 2, 4))
+        Assert.Null(Door.CellTowardsExit(Grid(4, 5), Math.PI / 2, 4))
+    End Sub
+
+    ''' <summary>
+    ''' A wall that ends on the floor's far edge is marked up to the cell at that edge.
+    ''' </summary>
+    <Fact>
+    Public Sub AWallToTheFarEdge_IsMarkedUpToIt()
+        Dim R As Zones = Floor(Opts, Data, 4.5, {4, 5, 10, 5}, 0, 0, 0, 0, 10, 10, 10, 10, 0)
+        Assert.True(R.Cells(9, 5).IsWall)
+        Assert.False(R.Cells(2, 5).IsWall)
+    End Sub
+
+    ''' <summary>
+    ''' With a screen right before the door no cell sees it; the ways then grow from the cell
+    ''' nearest the door, so the TD of the far corner is at least its distance from there.
+    ''' </summary>
+    <Fact>
+    Public Sub ADoorNoCellSees_GetsItsWaysFromTheNearestCell()
+        Dim R As Zones = Floor(Opts, Data, 4.5, {9.9F, 3, 9.9F, 7}, 0, 0, 0, 0, 10, 10, 10, 10, 0)
+        Dim Grid = R.MyExits(0).Waypoint.Cells
+        Assert.DoesNotContain(R.MyExits(0).Waypoint.AllCells, Function(C) C.DirectionSet)
+        Assert.True(Grid(0, 0).TD >= 9, "TD " & Grid(0, 0).TD)
     End Sub
 End Class

@@ -540,8 +540,7 @@ Public Class cls_Data
                             r.FxCumResult(i) = rndValue
                             r.xCumResult(i) = x + poffset1
                             r.xResult(i) = minimum + i / Its * (Max - minimum)
-                            ' At x = 0 this is infinite, so that point is drawn as 0.
-                            r.FxResult(i) = Exp(r.xResult(i) / (-b1)) / (r.xResult(i))
+                            r.FxResult(i) = Exp(r.xResult(i) / (-b1)) / b1
                             If Double.IsInfinity(r.FxResult(i)) Then
                                 r.FxResult(i) = 0
                             End If
