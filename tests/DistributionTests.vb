@@ -92,4 +92,17 @@ Public Class DistributionTests
         Assert.Null(d.CalculateDistributionValues(49, New FastRandom(3), False).FxResult)
         Assert.Same(It, d.It)
     End Sub
+
+    ''' <summary>
+    ''' The exponential density is drawn as e^(-x/b) / b over its peak 1/b, inside its closed ends.
+    ''' </summary>
+    <Fact>
+    Public Sub Exponential_DrawsItsDensity()
+        Dim d As New Dist With {.Type = Dist.DistributionType.Exponential}
+        d.Exponential = New Dist.Parameters With {.b = 2, .Min = 0, .Max = 6}
+        Dim r = d.CalculateDistributionValues(99, New FastRandom(7), False)
+        For i = 1 To 98
+            Assert.Equal(Math.Exp(-r.xResult(i) / 2), r.FxResult(i), 4)
+        Next
+    End Sub
 End Class

@@ -18,13 +18,18 @@ Public Class ModelTests
     ''' A 10 m x 10 m x 3 m room with People in it, a 1 m door in the middle of its east wall to
     ''' OUTSIDE, and Fire (a case's fire, which the room copies and grows).
     ''' </summary>
-    Private Function Room(ByVal People As Integer, Optional ByVal Fire As HRRS = Nothing) As Zones
+    Private Function Room(ByVal People As Integer, Optional ByVal Fire As HRRS = Nothing, Optional ByVal Vent As Vents = Nothing) As Zones
         TTAMAnalysis.People.Clear() : TTAMAnalysis.PopulationCount = 0
         Dim R As Zones = WaypointTests.Floor(Opts, Data, 4.5, Nothing, 0, 0, 0, 0, 10, 10, 10, 10, 0)
         R.InitialPopulation = People
         If Fire IsNot Nothing Then R.myHRR_RefData.FireName = Fire.Name : R.myHRR_RefData.Automatic = True
         R.z_InitializeHRR(If(Fire Is Nothing, New HRRS() {}, {Fire}), Data)
-        R.z_InitializeVents(New Vents() {}, {R, TTAMAnalysis.Outside}, Data)
+        If Vent IsNot Nothing Then
+            Dim InRoof As New Vents(Opts, False)
+            InRoof.myLandE.VentName = Vent.Name : InRoof.myLandE.ZoneToVentName = "OUTSIDE"
+            R.MyVents.Add(InRoof)
+        End If
+        R.z_InitializeVents(If(Vent Is Nothing, New Vents() {}, {Vent}), {R, TTAMAnalysis.Outside}, Data)
         Assert.Equal("", R.z_InitializePopulation(Data))
         Return R
     End Function
@@ -182,5 +187,37 @@ Public Class ModelTests
         Dim After As Integer = H.FlashedOverTime / Opts.Analysis.TimeStepSmk + 1
         Assert.Equal(500 * R.Area_Nett, H.Fire(After).Q, 0)
         Assert.True(H.Fire(After - 1).Q < H.Fire(After).Q)
+    End Sub
+
+    ''' <summary>
+    ''' A fan of 2 m3/s drawing at 2.5 m, from the start, extracts smoke as soon as the layer is a
+    ''' few tenths of a metre below it, up to what the fan moves.
+    ''' </summary>
+    <Fact>
+    Public Sub MechanicalExtract_DrawsTheLayerOnceItReachesTheFan()
+        Dim Fan As New Vents(Opts, False) With {.Name = "FAN"}
+        Fan.Mech.IsAvailable = True : Fan.Mech.ActivationType = Vents.When_.Time : Fan.Mech.m_Height = 2.5 : Fan.Mech.m3s_vent = 2 : Fan.Mech.NumperOfExtractPoints = 1
+        Dim R As Zones = Room(0, Fire(), Fan)
+        Dim t As Integer = 0
+        Do
+            t += 1
+            R.s_LayerCalc(t)
+        Loop Until R.smk(t).m < 2.3
+        Assert.InRange(R.smk(t).SmkVented, 0.0001, 2 / (Opts.Smoke.Rg * R.smk(t).K / (Opts.Smoke.P / 1000)) * Opts.Smoke.MW_smk)
+    End Sub
+
+    ''' <summary>
+    ''' A stair with no zone below, filled down to its floor with no vent, keeps its smoke there as
+    ''' a floor does.
+    ''' </summary>
+    <Fact>
+    Public Sub BottomStair_FilledToTheFloor_KeepsItsSmoke()
+        Dim R As Zones = Room(0, Fire())
+        R.Type = Zones.ZoneType.Stair
+        For t = 1 To UBound(R.smk)
+            R.s_LayerCalc(t)
+        Next
+        Assert.Equal(0.0F, R.smk(UBound(R.smk)).m)
+        Assert.True(R.smk(UBound(R.smk)).kg_smoke > R.smk(UBound(R.smk) - 1).kg_smoke)
     End Sub
 End Class

@@ -112,4 +112,45 @@ Public Class ViewTests
             Assert.Equal(Direction * 0.025F, Main.DirectX_.ZoomZ)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' In BuildingQRA the view draws every zone, whichever is chosen, when the mouse moves over it
+    ''' as when a key turns it.
+    ''' </summary>
+    <Fact>
+    Public Sub BuildingQRA_DrawsEveryZone_OnMouseAndKeys()
+        Global.TTAM.My.MyProject.Application.Type = AppType.BuildingQRA
+        Try
+            Using Main = ShowBuilding()
+                Dim Device = Main.DirectX_.Device
+                Main.trk_Time.Value = 40
+                Main.cmb_Zone.SelectedItem = "Floor1"
+                Dim Chosen As Integer = Device.DrawSubsetCount
+                Main.ActiveControl = Main.trk_Time
+                GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {New KeyEventArgs(Keys.Left)})
+                Dim Keyed As Integer = Device.DrawSubsetCount
+                Main.DirectX_.Meshes_MouseMove(Main.pic_DirectX, New MouseEventArgs(MouseButtons.None, 0, 0, 0, 0))
+                Assert.True(Keyed > Chosen)
+                Assert.Equal(Keyed, Device.DrawSubsetCount)
+            End Using
+        Finally
+            Global.TTAM.My.MyProject.Application.Type = AppType.TTAM
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' In TSAM, which loads no person mesh, setting up the device still colours the zone ends.
+    ''' </summary>
+    <Fact>
+    Public Sub TSAM_DeviceSetup_StillColoursTheZoneEnds()
+        Global.TTAM.My.MyProject.Application.Type = AppType.TSAM
+        Try
+            Using Main = ShowMain()
+                Dim ZoneEnd = GetType(DirectXClass).GetField("zoneEndMaterial", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main.DirectX_)
+                Assert.Equal(Drawing.Color.FromArgb(200, Drawing.Color.Black), ZoneEnd.Ambient)
+            End Using
+        Finally
+            Global.TTAM.My.MyProject.Application.Type = AppType.TTAM
+        End Try
+    End Sub
 End Class

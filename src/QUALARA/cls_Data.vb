@@ -548,6 +548,9 @@ Public Class cls_Data
                                 If r.FxResult(i) > r.FxResult(i - 1) Then
                                     y = r.FxResult(i)
                                 End If
+                            Else
+                                ' The density falls from here, so this is its peak.
+                                y = r.FxResult(i)
                             End If
                             It(i) = x + poffset1
                         Next
