@@ -707,7 +707,7 @@ Partial Public Class Zones
                     dirchk = False
                     Exit Do
                 Else
-                    i += CSng(theta)
+                    i += theta
                 End If
             End If
             sdeg += 1
@@ -715,9 +715,9 @@ Partial Public Class Zones
 
         aPerson.Tenability.CanWalkBackwards = False
         If dirchk Then
-            Return newdir + CSng(theta)
+            Return newdir + theta
         Else
-            Return newdir - CSng(theta)
+            Return newdir - theta
         End If
 
     End Function
@@ -744,23 +744,23 @@ Partial Public Class Zones
     ''' car holds still until TimeDoorsOpen + 2 s have passed.
     ''' </summary>
     Public Sub e_MoveLift(ByVal t As Integer)
-        Dim zLiftMax As Single = 1000
-        Dim zLiftMin As Single
-        zLiftMin = -1000
+        Dim zLiftMin As Single = 1000
+        Dim zLiftMax As Single
+        zLiftMax = -1000
 
         Static WaitingFlag As Boolean
         Static PeriodMovement As Single
         Static State As Single
         Static LiftPosition_Current As Single
         Static LiftPosition_To As Single
-        Static Accerlation As Single
+        Static TravelDirection As Single
         Static DistanceToTravel As Single
-        Static DistanceTraveling As Single
+        Static Acceleration As Single
         Static DistanceTraveled As Single
         Static DistanceBeforeSlowing As Single
         Static DistanceToTravelLocal As Single
-        Static IsWaiting As Single
-        Static LiftTimeWaiting As Single
+        Static DwellTime As Single
+        Static CarSpeed As Single
         Static SlowingOn As Boolean
 
         PeriodMovement += Options.Analysis.TimeStepSmk
@@ -773,16 +773,16 @@ Partial Public Class Zones
         If State = LiftSpeedState.Going Then
             Dim Liftcalls As List(Of Zones) = Me.e_AddLiftCallChoices
             zLiftHeight = Lift.Z(t - 1)
-            ' After this loop zLiftMin holds the highest called Z and zLiftMax the lowest.
+            ' After this loop zLiftMax holds the highest called Z and zLiftMin the lowest.
             ' Reaching either one reverses the direction of travel.
             For Each aZone In Liftcalls
-                If aZone.Position.Z > zLiftMin Then zLiftMin = aZone.Position.Z
-                If aZone.Position.Z < zLiftMax Then zLiftMax = aZone.Position.Z
+                If aZone.Position.Z > zLiftMax Then zLiftMax = aZone.Position.Z
+                If aZone.Position.Z < zLiftMin Then zLiftMin = aZone.Position.Z
 
             Next
 
-            If zLiftHeight = zLiftMin Then Accerlation = -Accerlation
-            If zLiftHeight = zLiftMax Then Accerlation = -Accerlation
+            If zLiftHeight = zLiftMax Then TravelDirection = -TravelDirection
+            If zLiftHeight = zLiftMin Then TravelDirection = -TravelDirection
 
 
             If Liftcalls.Count > 0 Then Lift.myDestinationZone = Liftcalls(0)
@@ -804,7 +804,7 @@ Partial Public Class Zones
             ' one call, no direction filter is applied. Calls behind the chosen direction are
             ' dropped, then the nearest call is served first.
             If NoneBelow Then
-                Accerlation = 1
+                TravelDirection = 1
             Else
                 For Each aZone In Liftcalls
                     If aZone.Position.Z > zLiftHeight Then
@@ -813,17 +813,17 @@ Partial Public Class Zones
                     End If
                 Next
                 If NoneAbove Then
-                    Accerlation = -1
+                    TravelDirection = -1
                 End If
             End If
 
             If Liftcalls.Count = 1 Then
-                Accerlation = 0
+                TravelDirection = 0
             End If
 
-            If Accerlation > 0 Then
+            If TravelDirection > 0 Then
                 Liftcalls.RemoveAll(AddressOf RemoveUnwantedCallsBelow)
-            ElseIf Accerlation < 0 Then
+            ElseIf TravelDirection < 0 Then
                 Liftcalls.RemoveAll(AddressOf RemoveUnwantedCallsAbove)
             End If
 
@@ -845,21 +845,21 @@ Partial Public Class Zones
 
 
             If LiftPosition_Current < LiftPosition_To Then
-                Accerlation = 1
+                TravelDirection = 1
             Else
-                Accerlation = -1
+                TravelDirection = -1
             End If
 
 
-            ' DistanceTraveling is the acceleration, Speed / TimeToMaxSpeed. DistanceBeforeSlowing
+            ' Acceleration a is Speed / TimeToMaxSpeed. DistanceBeforeSlowing
             ' is ½aT², the distance needed to reach full speed. For example, Speed 2 and time 2
             ' give a = 1 and 2 m. On a short trip this is capped at half the trip, so a 3 m trip
             ' speeds up for 1.5 m and slows for 1.5 m.
             DistanceToTravel = Abs(LiftPosition_Current - LiftPosition_To)
             DistanceTraveled = 0
-            LiftTimeWaiting = 0
-            DistanceTraveling = Lift.Speed / Lift.TimeToMaxSpeed
-            DistanceBeforeSlowing = 0.5 * DistanceTraveling * Lift.TimeToMaxSpeed ^ 2
+            CarSpeed = 0
+            Acceleration = Lift.Speed / Lift.TimeToMaxSpeed
+            DistanceBeforeSlowing = 0.5 * Acceleration * Lift.TimeToMaxSpeed ^ 2
 
             If (Abs(LiftPosition_To - LiftPosition_Current) / 2) < DistanceBeforeSlowing Then DistanceBeforeSlowing = Abs(LiftPosition_To - LiftPosition_Current) / 2
 
@@ -871,54 +871,54 @@ Partial Public Class Zones
 
         DistanceToTravelLocal = Abs(Lift.Z(t - 1) - Lift.myDestinationZone.Position.Z)
 
-        ' LiftTimeWaiting acts as the car's current speed. It rises by a·dt while accelerating,
+        ' CarSpeed is the car's current speed. It rises by a·dt while accelerating,
         ' falls near the target but never below a·dt so the car cannot stall, and otherwise
         ' cruises at Speed. It is then clamped to ±Speed.
         If DistanceTraveled < DistanceBeforeSlowing Then
-            LiftTimeWaiting += DistanceTraveling * Options.Analysis.TimeStepSmk
+            CarSpeed += Acceleration * Options.Analysis.TimeStepSmk
         ElseIf DistanceToTravelLocal < DistanceBeforeSlowing Then
-            LiftTimeWaiting -= DistanceTraveling * Options.Analysis.TimeStepSmk
-            If LiftTimeWaiting < (DistanceTraveling * Options.Analysis.TimeStepSmk) Then LiftTimeWaiting = DistanceTraveling * Options.Analysis.TimeStepSmk
+            CarSpeed -= Acceleration * Options.Analysis.TimeStepSmk
+            If CarSpeed < (Acceleration * Options.Analysis.TimeStepSmk) Then CarSpeed = Acceleration * Options.Analysis.TimeStepSmk
         Else
-            LiftTimeWaiting = Lift.Speed
+            CarSpeed = Lift.Speed
 
         End If
 
-        If Abs(LiftTimeWaiting) > Lift.Speed Then
+        If Abs(CarSpeed) > Lift.Speed Then
 
-            If LiftTimeWaiting > 0 Then
-                LiftTimeWaiting = Lift.Speed
+            If CarSpeed > 0 Then
+                CarSpeed = Lift.Speed
             Else
-                LiftTimeWaiting = -Lift.Speed
+                CarSpeed = -Lift.Speed
 
             End If
 
         End If
-        If IsWaiting = 0 Then
-            Lift.Z(t) = Lift.Z(t - 1) + LiftTimeWaiting * Options.Analysis.TimeStepSmk * Accerlation
+        If DwellTime = 0 Then
+            Lift.Z(t) = Lift.Z(t - 1) + CarSpeed * Options.Analysis.TimeStepSmk * TravelDirection
         Else
             Lift.Z(t) = Lift.Z(t - 1)
         End If
         DistanceTraveled = Abs(Lift.Z(t) - LiftPosition_Current)
 
         ' Within one acceleration step of the target, the car snaps to the floor Z. It then
-        ' dwells: IsWaiting grows by one time step per call and blocks movement. After more than 3
+        ' dwells: DwellTime grows by one time step per call and blocks movement. After more than 3
         ' s it docks, resets the state so the next call plans a new trip, and clears the call
         ' list.
-        If DistanceTraveled >= DistanceToTravel - DistanceTraveling * Options.Analysis.TimeStepSmk Then
+        If DistanceTraveled >= DistanceToTravel - Acceleration * Options.Analysis.TimeStepSmk Then
             Lift.Z(t) = Lift.myDestinationZone.Position.Z
-            LiftTimeWaiting = 0
+            CarSpeed = 0
 
-            If IsWaiting > 3 Then
+            If DwellTime > 3 Then
                 Lift.Docked = True
-                IsWaiting = 0
+                DwellTime = 0
                 PeriodMovement = 0
                 State = LiftSpeedState.Going
                 SlowingOn = True
                 WaitingFlag = False
                 Lift.myLiftCalls.Clear()
             Else
-                IsWaiting += Options.Analysis.TimeStepSmk
+                DwellTime += Options.Analysis.TimeStepSmk
             End If
         End If
 
@@ -961,25 +961,19 @@ Partial Public Class Zones
 
     End Function
     Private Function RemoveCurrentPostionZones(ByVal aZone As Zones) As Boolean
-        Dim ZoneToRemove As Zones
-        ZoneToRemove = aZone
-        If ZoneToRemove.Position.Z = zLiftHeight Then
+        If aZone.Position.Z = zLiftHeight Then
             Return True
         End If
     End Function
 
 
     Private Function RemoveUnwantedCallsBelow(ByVal aZone As Zones) As Boolean
-        Dim ZoneToRemove As Zones
-        ZoneToRemove = aZone
-        If ZoneToRemove.Position.Z < zLiftHeight Then
+        If aZone.Position.Z < zLiftHeight Then
             Return True
         End If
     End Function
     Private Function RemoveUnwantedCallsAbove(ByVal aZone As Zones) As Boolean
-        Dim ZoneToRemove As Zones
-        ZoneToRemove = aZone
-        If ZoneToRemove.Position.Z > zLiftHeight Then
+        If aZone.Position.Z > zLiftHeight Then
             Return True
         End If
     End Function
@@ -2029,33 +2023,33 @@ AllPlaced:
         Dim V_fire As Single
 
         ' Entrainment height is the clear height below the layer, never below 0.
-        Dim v_temp As Single = Math.Max(Me.smk_t.m, 0)
+        Dim ClearHeight As Single = Math.Max(Me.smk_t.m, 0)
 
         If Not (Me.MyHRR Is Nothing) Then
             With Me.MyHRR
-                Dim CharacteristicDia As Single
+                Dim QStar As Single
                 If .Fire(t).Q > 0 Then
                     ' The virtual origin ZL is never above the floor, because Min(…, 0) is taken.
-                    CharacteristicDia = .Fire(t).Q / (1110 * .Fire(t).Dia ^ 2.5)
-                    Dim ZL As Single = Math.Min((-1.02 * .Fire(t).Dia) + (1.38 * CharacteristicDia ^ (2 / 5) * .Fire(t).Dia), 0)
+                    QStar = .Fire(t).Q / (1110 * .Fire(t).Dia ^ 2.5)
+                    Dim ZL As Single = Math.Min((-1.02 * .Fire(t).Dia) + (1.38 * QStar ^ (2 / 5) * .Fire(t).Dia), 0)
 
                     'modified virtual origin which allows for the lower flame height when the plume is not touching the ground
 
 
-                    If v_temp > .Fire(t).m_height Then
+                    If ClearHeight > .Fire(t).m_height Then
                         'Steady State Plume
-                        If v_temp > 5 * .Fire(t).Dia Then
+                        If ClearHeight > 5 * .Fire(t).Dia Then
                             ' Far above the fire (more than 5 diameters) the far-field rule
                             ' applies. Otherwise the near-field rule 0.19 × πD × z^1.5 applies.
                             ' For example, D = 1 and z = 3 give about 3.1 kg/s.
-                            V_fire = 0.071 * .Fire(t).Qp ^ (1 / 3) * (v_temp - ZL) ^ (5 / 3)
+                            V_fire = 0.071 * .Fire(t).Qp ^ (1 / 3) * (ClearHeight - ZL) ^ (5 / 3)
                         Else
-                            V_fire = 0.19 * .Fire(t).Dia * PI * v_temp ^ (3 / 2)
+                            V_fire = 0.19 * .Fire(t).Dia * PI * ClearHeight ^ (3 / 2)
                         End If
 
                     Else
                         'Flame Ejection
-                        V_fire = 0.19 * .Fire(t).Dia * PI * v_temp ^ (3 / 2)
+                        V_fire = 0.19 * .Fire(t).Dia * PI * ClearHeight ^ (3 / 2)
 
                     End If
                     With .Spk
@@ -2064,7 +2058,7 @@ AllPlaced:
                         If .Availible And .Activated And .DropLayer And .LayerHasDroped = False And .SpkActivationTime < (t * Options.Analysis.TimeStepSmk) Then
                             Dim aLayerDepth As Single
 
-                            aLayerDepth = v_temp * 0.8
+                            aLayerDepth = ClearHeight * 0.8
 
                             V_fire = V_fire + aLayerDepth * Me.Area_Nett * 1.18
                             Me.MyHRR.Spk.LayerHasDroped = True
@@ -2085,7 +2079,7 @@ AllPlaced:
             rho_s = (1 * (Options.Smoke.P / 1000)) / (Options.Smoke.Rg * Me.smk_t.K) * Options.Smoke.MW_smk      'Smoke density
             delT = rho_s - rho_e
 
-            Dim Z As Single = Me.Height - v_temp
+            Dim Z As Single = Me.Height - ClearHeight
             If Math.Exp(Z) > 0 Then
                 V_fire = V_fire + (-k * delT / Math.Exp(Z)) * Me.Area_Nett
             Else
@@ -2107,7 +2101,6 @@ AllPlaced:
         Dim LayerDepthVenting As Single
         Dim TotalLayerDepthVenting As Single
         Dim NumOfExhaustPoints As Integer
-        Dim NumberOfExhaustPoints As Integer
         Dim MaxMFExhaust As Double
 
         With Me
@@ -2148,9 +2141,7 @@ AllPlaced:
                                 'This estimates the number of extract points
                                 If MaxMFExhaust > 100 Then MaxMFExhaust = 100
 
-                                NumberOfExhaustPoints = CInt(MaxMFExhaust)
-
-                                Me.smk_t.NumExtractPoints = NumberOfExhaustPoints
+                                Me.smk_t.NumExtractPoints = CInt(MaxMFExhaust)
                             Else
 
                                 TotalSmkVentAvailible = 0
@@ -2590,7 +2581,7 @@ EnoguhNoVenting2:
     End Function
     ''' <summary>
     ''' Roof vent flow with an inlet. h is the smoke depth below the soffit. A negative value under
-    ''' the root gives NaN, which becomes 0, and only positive flow is passed on. rhovent holds the
+    ''' the root gives NaN, which becomes 0, and only positive flow is passed on. T_inf holds the
     ''' ambient temperature in K.
     ''' </summary>
     Private Function s_msLostNatRooFVent(ByVal t As Integer, ByVal AVent As Vents) As Single
@@ -2608,18 +2599,18 @@ EnoguhNoVenting2:
         Rho_inf = (1 * (Options.Smoke.P / 1000)) / (Options.Smoke.Rg * (Options.Smoke.T_amb + 273)) * Options.Smoke.MW_smk
 
 
-        Dim t_inf As Single
+        Dim Tp As Single
         Dim h As Single
         Dim Tvent As Single
-        Dim rhovent As Single
+        Dim T_inf As Single
         Dim g As Single = 9.81
         h = AVent.Nat.m_Soffit - Me.smk_t.m  'this is the height between NPP and vent
 
-        t_inf = Me.smk_t.K - (273 + Options.Smoke.T_amb)
+        Tp = Me.smk_t.K - (273 + Options.Smoke.T_amb)
         Tvent = Me.smk_t.K
-        rhovent = Options.Smoke.T_amb + 273 'its assumed that there is no temperature rise across vent
+        T_inf = Options.Smoke.T_amb + 273 'its assumed that there is no temperature rise across vent
 
-        Dim MsRoofVent As Single = a_vent * cd_vent * Rho_inf * ((2 * g * h * t_inf * rhovent) / (Tvent ^ 2 + (a_vent * cd_vent / (a_inlet * cd_inlet)) ^ 2 * rhovent * Tvent)) ^ 0.5
+        Dim MsRoofVent As Single = a_vent * cd_vent * Rho_inf * ((2 * g * h * Tp * T_inf) / (Tvent ^ 2 + (a_vent * cd_vent / (a_inlet * cd_inlet)) ^ 2 * T_inf * Tvent)) ^ 0.5
         If Single.IsNaN(MsRoofVent) Then MsRoofVent = 0
         If MsRoofVent > 0 Then Me.s_AddMassEnergyParticulateCO(t, AVent, MsRoofVent, 0)
         Return MsRoofVent
@@ -2630,8 +2621,7 @@ EnoguhNoVenting2:
     End Function
 
     Private Function s_QsLost(ByVal t As Integer) As Single
-        Dim QsLost As Single = s_QsCond(t) + s_QsRad(t) + s_QsMass(t)
-        Return QsLost
+        Return s_QsCond(t) + s_QsRad(t) + s_QsMass(t)
     End Function
 
     Private Function s_QsCond(ByVal t As Integer) As Single
@@ -2661,8 +2651,7 @@ EnoguhNoVenting2:
 
     Private Function s_QsMass(ByVal t As Integer) As Single
         ' Heat leaves with the vented mass. SmkVented must already hold this step's value.
-        Dim QsMass As Single = (Me.smk_t.K - (Options.Smoke.T_amb + 273)) * (Options.Smoke.Cp_smk * Me.smk_t.SmkVented * Options.Analysis.TimeStepSmk)
-        Return QsMass
+        Return (Me.smk_t.K - (Options.Smoke.T_amb + 273)) * (Options.Smoke.Cp_smk * Me.smk_t.SmkVented * Options.Analysis.TimeStepSmk)
     End Function
 
 #End Region
@@ -2681,7 +2670,7 @@ EnoguhNoVenting2:
         Dim ViewFactor As Single
         Dim A, B, X1, X1Max As Single
 
-        Dim Temp As Single
+        Dim Emissivity As Single
         If Me.smk_t.K < 373 Then P.t(t).Hazard.Rad = 0 : Return 0
 
         Dim dx As Single
@@ -2715,10 +2704,10 @@ EnoguhNoVenting2:
             ViewFactor = 1
         End If
 
-        Temp = (1 - (Math.Exp(-(0.33 + 470 * (Me.smk_t.kg_part / Me.smk_t.m3)) * (P.Egress.CurrentZone.Height - Me.smk_t.m))))
-        If Temp > 1 Then Temp = 1
-        If Temp < 0 Then Temp = 0
-        P.t(t).Hazard.Rad = Temp * ViewFactor * 0.0000000000567 * (Me.smk_t.K ^ 4 - (Options.Smoke.T_amb + 273) ^ 4)
+        Emissivity = (1 - (Math.Exp(-(0.33 + 470 * (Me.smk_t.kg_part / Me.smk_t.m3)) * (P.Egress.CurrentZone.Height - Me.smk_t.m))))
+        If Emissivity > 1 Then Emissivity = 1
+        If Emissivity < 0 Then Emissivity = 0
+        P.t(t).Hazard.Rad = Emissivity * ViewFactor * 0.0000000000567 * (Me.smk_t.K ^ 4 - (Options.Smoke.T_amb + 273) ^ 4)
         Return P.t(t).Hazard.Rad
 
     End Function
