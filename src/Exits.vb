@@ -148,10 +148,10 @@ Imports TTAM.Areas
             AvOffset = (an + bn) / 2
         End Sub
     End Structure
-    Public Sub New(ByVal Options_ As TTAMdataCls_00.cls_Options, ByVal ZoneFrom As Zones, ByVal aTemp As TTAMAnalysis)
+    Public Sub New(ByVal Options_ As TTAMdataCls_00.cls_Options, ByVal ZoneFrom As Zones, ByVal TTAMdata As TTAMAnalysis)
         Options = Options_
         ' One random draw is made per exit, at construction.
-        Rnd = aTemp.TTAM_rnd.NextDouble
+        Rnd = TTAMdata.TTAM_rnd.NextDouble
         ExitFrom = ZoneFrom
         ' ReDim takes the upper bound, so there is one slot per smoke step plus index 0. Example:
         ' AnalysisTime 600 and TimeStepSmk 0.5 give indices 0 to 1200. Callers' t must not exceed
@@ -714,9 +714,9 @@ ByVal end2 As VerticeData) As VerticeData
         If OnOff.On_ + OnOff.Off > 0 Then
             tNow -= OnOff.Start
             ' Worked numbers: Start 10, On_ 30, Off 20, t × TimeStepSmk 75. Then tNow is 65, the
-            ' cycle is 50, Integer_ is 1 and D is 15. Since 15 ≤ 30, the exit is open.
-            Dim Integer_ As Integer = Int(tNow / (OnOff.On_ + OnOff.Off))
-            Dim D As Single = tNow - Integer_ * (OnOff.On_ + OnOff.Off)
+            ' cycle is 50, WholeCycles is 1 and D is 15. Since 15 ≤ 30, the exit is open.
+            Dim WholeCycles As Integer = Int(tNow / (OnOff.On_ + OnOff.Off))
+            Dim D As Single = tNow - WholeCycles * (OnOff.On_ + OnOff.Off)
             If D > OnOff.On_ Then
                 ' A closed step returns before density and flow are logged, and
                 ' RemainderPopulation carries over unchanged.
@@ -1300,8 +1300,7 @@ ByVal end2 As VerticeData) As VerticeData
         ' Beyond a TD of 5, the cell must also flow the same way, be no denser than the current
         ' cell, and be below 75% of MaxDensity. Closer in, crowding is ignored.
         If NewCell.TD > 5 Then
-            Dim SameDir As Boolean = SameDirection(aCell, NewCell)
-            If SameDir = False Then Return Nothing
+            If SameDirection(aCell, NewCell) = False Then Return Nothing
             If NewCell.myZoneCell.Density > aCell.myZoneCell.Density Then Return Nothing
             If NewCell.myZoneCell.Density > Options.Egress.MaxDensity * 0.75 Then Return Nothing
         End If
@@ -1338,7 +1337,7 @@ ByVal end2 As VerticeData) As VerticeData
                 Dim NewCell_St As ExitCell
                 Dim NewCell_end As ExitCell
                 Dim D As Single
-                Dim AStar As Single
+                Dim EdgeAngle As Single
                 Dim j As Integer
                 If i < aZone.AreaPolygonWithBlockages.Count - 1 Then j = i + 1 Else j = 0
                 ' Assigning a Single to an Integer rounds half to even, and the result is then
@@ -1360,12 +1359,12 @@ ByVal end2 As VerticeData) As VerticeData
                 'end NEWCELL is Nothing =to nearest cell
                 If NewCell_St Is Nothing = False And NewCell_end Is Nothing = False AndAlso NewCell_St Is NewCell_end = False Then
                     D = Distance(NewCell_St.X, NewCell_end.X, NewCell_St.Y, NewCell_end.Y)
-                    AStar = NewCell_St.chkAngle(NewCell_end) * (Math.PI / 180)
+                    EdgeAngle = NewCell_St.chkAngle(NewCell_end) * (Math.PI / 180)
                     ' The walk starts and ends half a unit beyond each end, so the corner cells
                     ' are included.
                     For DOffset As Single = -0.5 To D + 0.5 Step 0.5
-                        X_St = Int(NewCell_St.X + Math.Sin(AStar) * DOffset)
-                        y_St = Int(NewCell_St.Y + Math.Cos(AStar) * DOffset)
+                        X_St = Int(NewCell_St.X + Math.Sin(EdgeAngle) * DOffset)
+                        y_St = Int(NewCell_St.Y + Math.Cos(EdgeAngle) * DOffset)
                         If X_St > UBound(aZone.Cells, 1) Then X_St = UBound(aZone.Cells, 1)
                         If y_St > UBound(aZone.Cells, 2) Then y_St = UBound(aZone.Cells, 2)
                         If X_St < 0 Then X_St = 0
@@ -1728,7 +1727,7 @@ ByVal end2 As VerticeData) As VerticeData
     Public Sub CalcWeightedAngle(ByVal t As Integer, ByVal TTAMdata As TTAMAnalysis)
         'Ensure that person at exit has angle of exit and wall to follow.- away from closest person moving through exit
         Dim Dir_Test As Single
-        Dim House(1) As Single
+        Dim DirSum(1) As Single
         For Each aExitCell As ExitCell In Waypoint.AllCellsInMainLoop
             ' This is true when t is a multiple of 25, including 0.
             If Int(t / 25) = t / 25 Then SetDirectionWeighted(aExitCell, TTAMdata)
@@ -1737,23 +1736,23 @@ ByVal end2 As VerticeData) As VerticeData
             ' cell Direction before jitter.
             If aExitCell.myZoneCell.People.Count > 1 And aExitCell.TD > 5 Then
                 If aExitCell.myZoneCell.People.Count >= 2 Then
-                    House(0) = 0 : House(1) = 0
+                    DirSum(0) = 0 : DirSum(1) = 0
                     For Each Person_ As Person In aExitCell.myZoneCell.People
                         If Person_.Egress.ExitTowards Is Me Then
-                            House(0) += Math.Sin(Person_.Egress.Direction_deg * (Math.PI / 180))
-                            House(1) += Math.Cos(Person_.Egress.Direction_deg * (Math.PI / 180))
+                            DirSum(0) += Math.Sin(Person_.Egress.Direction_deg * (Math.PI / 180))
+                            DirSum(1) += Math.Cos(Person_.Egress.Direction_deg * (Math.PI / 180))
                         Else
-                            House(0) += Math.Sin(Dir_Test)
-                            House(1) += Math.Cos(Dir_Test)
+                            DirSum(0) += Math.Sin(Dir_Test)
+                            DirSum(1) += Math.Cos(Dir_Test)
                         End If
                     Next
                     ' People heading to this exit add their own heading. Others add the cell
                     ' Direction.
-                    Dir_Test = Math.Atan2(House(0), House(1))
+                    Dir_Test = Math.Atan2(DirSum(0), DirSum(1))
                 End If
-                House(0) = Math.Sin(Dir_Test)
-                House(1) = Math.Cos(Dir_Test)
-                Dim c1 As New cls_NearBusyAreaParameters(House(0), House(1), 1)
+                DirSum(0) = Math.Sin(Dir_Test)
+                DirSum(1) = Math.Cos(Dir_Test)
+                Dim c1 As New cls_NearBusyAreaParameters(DirSum(0), DirSum(1), 1)
                 Dim PPList As New List(Of cls_NearBusyAreaParameters)
                 For Each Cell_Temp As ExitCell In aExitCell.ExitTowardsCells
                     If Cell_Temp IsNot aExitCell AndAlso Cell_Temp.myZoneCell.People.Count > 0 AndAlso SameDirection(aExitCell, Cell_Temp) = False Then
@@ -1807,24 +1806,24 @@ ByVal end2 As VerticeData) As VerticeData
                     Dir_Test = aExitCell.Direction
                 End If
                 ' The chosen heading weighs 2 against the neighbour bearings added next.
-                House(0) = Math.Sin(Dir_Test) * 2 : House(1) = Math.Cos(Dir_Test) * 2
+                DirSum(0) = Math.Sin(Dir_Test) * 2 : DirSum(1) = Math.Cos(Dir_Test) * 2
                 For Each Cell_Neighbour As ExitCell In aExitCell.NeighbouringCells
                     Dim aCell_Ang As Single = aExitCell.chkAngle(Cell_Neighbour) * (Math.PI / 180)
 
                     ' A denser neighbour gets a smaller weight. Example: own density 2 and
                     ' neighbour 5 give 0.5.
                     Dim Wt As Single = (aExitCell.myZoneCell.Density + 1) / (Cell_Neighbour.myZoneCell.Density + 1)
-                    House(0) += Math.Sin(aCell_Ang) * Wt
-                    House(1) += Math.Cos(aCell_Ang) * Wt
+                    DirSum(0) += Math.Sin(aCell_Ang) * Wt
+                    DirSum(1) += Math.Cos(aCell_Ang) * Wt
                 Next
                 Dim LocalDensityFactor As Single
 
                 ' At MaxDensity the factor is 0.25: 75% of the blended vector plus 25% of the unit
                 ' heading.
                 LocalDensityFactor = aExitCell.myZoneCell.Density / Me.Options.Egress.MaxDensity * 1 / 4
-                House(0) *= (1 - LocalDensityFactor) : House(1) *= (1 - LocalDensityFactor)
-                House(0) += Math.Sin(Dir_Test) * LocalDensityFactor : House(1) += Math.Cos(Dir_Test) * LocalDensityFactor
-                Dir_Test = Math.Atan2(House(0), House(1))
+                DirSum(0) *= (1 - LocalDensityFactor) : DirSum(1) *= (1 - LocalDensityFactor)
+                DirSum(0) += Math.Sin(Dir_Test) * LocalDensityFactor : DirSum(1) += Math.Cos(Dir_Test) * LocalDensityFactor
+                Dir_Test = Math.Atan2(DirSum(0), DirSum(1))
                 If aExitCell.myZoneCell.Density > Me.Options.Egress.MaxDensity * 1 / 2 Then 'Mimimise movement into high density areas- move away from danger
                     Dim MinDensity As Single = Me.Options.Egress.MaxDensity * 1 / 4
                     For Each Cell_Neighbour As ExitCell In aExitCell.NeighbouringCells
@@ -1846,12 +1845,12 @@ ByVal end2 As VerticeData) As VerticeData
             ' 0.1.
             aExitCell.DirectionChosenLst.Add(Dir_Test)
             If aExitCell.DirectionChosenLst.Count > 3 Then aExitCell.DirectionChosenLst.RemoveAt(0)
-            House(0) = 0 : House(1) = 0
+            DirSum(0) = 0 : DirSum(1) = 0
             For Each aDirection As Single In aExitCell.DirectionChosenLst
-                House(0) += Math.Sin(aDirection)
-                House(1) += Math.Cos(aDirection)
+                DirSum(0) += Math.Sin(aDirection)
+                DirSum(1) += Math.Cos(aDirection)
             Next
-            Dir_Test = Math.Atan2(House(0), House(1))
+            Dir_Test = Math.Atan2(DirSum(0), DirSum(1))
             aExitCell.DirectionChosen = Dir_Test
         Next
     End Sub

@@ -687,7 +687,6 @@ BlockFound:
         If aBlockage.Count <= 2 Then Return -1
 
         Dim counter As Integer = 0
-        Dim idx As Integer
         Dim CounterBlockage As Integer
         Dim BlockageIndex As Integer
         Dim NearestDist As Single = Single.MaxValue
@@ -701,9 +700,8 @@ BlockFound:
                 If NearestDist2 < NearestDist Then
 
                     NearestDist = NearestDist2
-                    idx = counter
                     CounterBlockage = BlockageIndex
-                    IndexPoint = idx
+                    IndexPoint = counter
 
                 End If
                 BlockageIndex += 1
@@ -1074,7 +1072,7 @@ DontNeedtoDoLoop:
     ''' Returns the smallest straight distance from the cell to any exit midpoint, or 100000 when
     ''' there are no exits.
     ''' </summary>
-    Private Function z_InitializeMaxDistanceToExit(ByVal aGridCell As ZoneCell, ByVal ExitLst As List(Of Exits)) As Single
+    Private Function z_InitializeMinDistanceToExit(ByVal aGridCell As ZoneCell, ByVal ExitLst As List(Of Exits)) As Single
         Dim TD As Single
         Dim TD2 As Single
         Dim x As Single
@@ -1448,7 +1446,7 @@ DontNeedtoDoLoop:
         End If
     End Function
 
-    Public Sub z_InitializeExits(ByVal AllExits() As Exits, ByVal Zones() As Zones, ByVal AllAreas() As Areas, ByVal RenderOnly As Boolean, ByVal aTemp As TTAMAnalysis)
+    Public Sub z_InitializeExits(ByVal AllExits() As Exits, ByVal Zones() As Zones, ByVal AllAreas() As Areas, ByVal RenderOnly As Boolean, ByVal TTAMdata As TTAMAnalysis)
 
         Dim aZone As Zones
         Dim aExit As Exits
@@ -1465,7 +1463,7 @@ DontNeedtoDoLoop:
                             If Not (aExit.Width <= 0.5) Then
 
 
-                                newExit = New Exits(Options, Me, aTemp)
+                                newExit = New Exits(Options, Me, TTAMdata)
 
                                 Me.MyExits.Add(newExit)
 
