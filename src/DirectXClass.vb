@@ -125,10 +125,9 @@ Partial Public Class DirectXClass
             Drawfont = New Direct3D.Font(Device, New System.Drawing.Font("Arial", 18, FontStyle.Regular))
             Pause = False
         Catch ex As DirectXException
-            Dim st As String = ex.Message & Chr(13) & "Error String: " & _
-                ex.ErrorString.ToString & Chr(13) & "Error Code: " & _
-                ex.ErrorCode.ToString & Chr(13)
-            MsgBox(st, MsgBoxStyle.Critical)
+            MsgBox(ex.Message & vbCr & "Error String: " & _
+                ex.ErrorString.ToString & vbCr & "Error Code: " & _
+                ex.ErrorCode.ToString & vbCr, MsgBoxStyle.Critical)
             Application.DoEvents()
             Return False
         End Try
@@ -197,7 +196,7 @@ Partial Public Class DirectXClass
             For i = 0 To 11
                 Select Case i
                     Case 0 : Me.Colors_(i) = Color.FromArgb(100, Color.Blue)
-                    Case 1 : Me.Colors_(i) = Color.FromArgb(255, 255, 0, 0)
+                    Case 1 : Me.Colors_(i) = Color.FromArgb(255, Color.Red)
                     Case 2 : Me.Colors_(i) = Color.FromArgb(255, Color.Red)
                     Case 3 : Me.Colors_(i) = Color.FromArgb(200, Color.Black)
                     Case 4 : Me.Colors_(i) = Color.FromArgb(200, Color.DarkSlateBlue)
@@ -356,7 +355,7 @@ Partial Public Class DirectXClass
         Try
             Device.RenderState.CullMode = Cull.None
             Device.RenderState.FillMode = FillMode.Solid
-            Device.Clear(ClearFlags.Target Or ClearFlags.ZBuffer, Color.FromArgb(CInt(Options.General.BackColor)), 1.0F, 0)
+            Device.Clear(ClearFlags.Target Or ClearFlags.ZBuffer, Color.FromArgb(Options.General.BackColor), 1.0F, 0)
             Device.BeginScene()
             Rendering = True
             SetupMatrices()
@@ -731,11 +730,11 @@ Partial Public Class DirectXClass
                         ' units tall. Raising it by 1 puts its base on the floor.
                         Device.Transform.World = DXMatrix(1, 2, 1, 0, 0, 0, 0, 0, 0, Person_.t(t).Position.X, Person_.t(t).Position.Z + 1, Person_.t(t).Position.Y)
 
-                        Dim Temp As Integer
+                        Dim Red As Integer
 
-                        Temp = Math.Min(255.0F, Person_.t(t).Hazard.CO_FED * 255)
-                        If Temp < 0 Then Temp = 0
-                        Colour = Color.FromArgb(Temp, 255 - Temp, 0)
+                        Red = Math.Min(255.0F, Person_.t(t).Hazard.CO_FED * 255)
+                        If Red < 0 Then Red = 0
+                        Colour = Color.FromArgb(Red, 255 - Red, 0)
 
                         ' The box form turns black at CO FED 1. The full mesh uses
                         ' Person_.Tenability.FED_max instead.
@@ -762,7 +761,7 @@ Partial Public Class DirectXClass
     End Sub
     Private Sub DrawExits(ByVal Zone As Zones, ByVal t As Integer)
         If My.Application.Type = AppType.TSAM Then Exit Sub
-        Dim ColourValue As Color = Color.FromArgb(200, 0, 255, 0)
+        Dim ColourValue As Color = Color.FromArgb(200, Color.Lime)
         Dim Str As String
         Dim FontSize As Integer = 100
         Dim m As Material
@@ -1173,9 +1172,9 @@ Partial Public Class DirectXClass
                 If Math.Abs(.Loops) > 0 Then
                     Dim XLenght As Single
                     Dim YLength As Single
-                    Dim Obj_Y As Single
+                    Dim SegmentAngle As Single
 
-                    Dim Zlocation As Single
+                    Dim SpiralRadius As Single
 
                     YLength = Zone.Length
                     XLenght = YLength * System.Math.Cos(RotateWholeObj)
@@ -1183,7 +1182,7 @@ Partial Public Class DirectXClass
                     ' The spiral radius is chosen so that Loops turns use up the horizontal
                     ' length. Length 20, SpinVert 0 and Loops 1 give a radius of 20 / (2 * PI) =
                     ' 3.18.
-                    Zlocation = XLenght / .Loops / Math.PI / 2
+                    SpiralRadius = XLenght / .Loops / Math.PI / 2
                     Dim LengthReduce As Single
                     ' Int(Length) segments are stretched to cover the whole length. Length 10.5
                     ' gives 11 / 10.5 = 1.048 per segment. A length below 1 draws no segments.
@@ -1197,17 +1196,17 @@ Partial Public Class DirectXClass
                     For i = 0 To Int(Zone.Length) - 1
                         ' Each segment advances by 2 * PI * Loops / Int(Length) around the spiral,
                         ' offset by the zone's horizontal spin.
-                        Obj_Y = 2 * Math.PI * Zone.Loops * (i / Int(Zone.Length)) - Rotate
+                        SegmentAngle = 2 * Math.PI * Zone.Loops * (i / Int(Zone.Length)) - Rotate
 
                         WorldMatix = Matrix.Scaling(LengthReduce, Zone.Height, Zone.Width)
                         WorldMatix = Matrix.Multiply(WorldMatix, Matrix.Translation(LengthReduce / 2, Zone.Height / 2, Zone.Width / 2))
-                        WorldMatix = Matrix.Multiply(WorldMatix, Matrix.RotationYawPitchRoll(Obj_Y, 0, 0))
+                        WorldMatix = Matrix.Multiply(WorldMatix, Matrix.RotationYawPitchRoll(SegmentAngle, 0, 0))
 
                         WorldMatix = Matrix.Multiply(WorldMatix, Matrix.Translation(-LengthReduce / 2, -Zone.Height / 2, -Zone.Width / 2))
-                        Xsin = System.Math.Sin(Obj_Y) * Zlocation
+                        Xsin = System.Math.Sin(SegmentAngle) * SpiralRadius
                         ' Subtracting the radius keeps the angle-zero segment on the zone position
                         ' and not one radius away.
-                        Ycos = System.Math.Cos(Obj_Y) * Zlocation - Zlocation
+                        Ycos = System.Math.Cos(SegmentAngle) * SpiralRadius - SpiralRadius
                         ' Each segment rises by sin(pitch) times its distance along the ramp.
                         Zsin = System.Math.Sin(RotateWholeObj) * i * LengthReduce
                         WorldMatix = Matrix.Multiply(WorldMatix, Matrix.Translation(Zone.Position.X + LengthReduce / 2 + LookAt.X.Mid + Xsin, Zone.Position.Z + LookAt.Z.Mid + Zone.Height / 2 + Zsin, LookAt.Y.Mid + Zone.Width / 2 + Zone.Position.Y + Ycos))
@@ -1368,8 +1367,8 @@ Partial Public Class DirectXClass
             ' points give spacing 5 and centres at 2.5 and 7.5. With zero points the spacing is 0
             ' and converting Width / 0 to Integer throws, which the Catch swallows.
             Dim PointSpacing As Single = Math.Sqrt(AreaPer)
-            Dim intLength As Integer = Zone.Width / PointSpacing
-            Dim intWidth As Integer = Zone.Length / PointSpacing
+            Dim intWidth As Integer = Zone.Width / PointSpacing
+            Dim intLength As Integer = Zone.Length / PointSpacing
             Dim XofPoint As Integer
             Dim YofPoint As Integer
             Dim FractionOfZone As Single
@@ -1394,7 +1393,7 @@ Partial Public Class DirectXClass
                     End If
                     ExtractLocation.Y = Zone.Position.Y + ((YofPoint * PointSpacing) + PointSpacing / 2)
                     YofPoint = YofPoint + 1
-                    If YofPoint >= intLength Then
+                    If YofPoint >= intWidth Then
                         YofPoint = 0
                         XofPoint = XofPoint + 1
                     End If
