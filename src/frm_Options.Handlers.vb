@@ -121,7 +121,7 @@ Partial Public Class frm_Options
             With Options.General
                 ' The colour is stored as a packed ARGB integer, so alpha is included. For
                 ' example, &HFFFFFFFF gives opaque white.
-                lab_Colour.BackColor = Color.FromArgb(CInt(.BackColor))
+                lab_Colour.BackColor = Color.FromArgb(.BackColor)
                 txt_TextSize.Text = .TextSize
 
                 ' Cleared first so a second Load does not append duplicates. Item order and
@@ -256,7 +256,7 @@ Partial Public Class frm_Options
     End Sub
 
 
-    Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmb_ExcelLocation.SelectedIndexChanged
+    Private Sub cmb_ExcelLocation_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmb_ExcelLocation.SelectedIndexChanged
         Dim box As ComboBox = CType(sender, ComboBox)
 
         If box.SelectedItem = "(Browse)" Then
